@@ -803,7 +803,7 @@ L0:
 
         ' If FormatMessage fails, the result is an empty string, not the unused buffer.
         If lngRetChar > 0 Then
-            MessageBuffer = Left$(MessageBuffer, InStr(MessageBuffer, Chr$(0)) - 1)
+            MessageBuffer = Left$(MessageBuffer, InStr(MessageBuffer, Chr(0)) - 1)
         Else
             MessageBuffer = ""
         End If

@@ -228,7 +228,7 @@ Public Class frmMain
                     If PSW.IndexOf("==**//") = 0 AndAlso PSW.Length >= "==**//".Length Then
                         PSW = PSW.Substring("==**//".Length)
                         'パスワード復号
-                        PSW = clsCriptDes3.CryptDesStrs(PSW, False, "DES_KEY_PLACEHOLDER")
+                        PSW = clsCriptDes3.CryptDesStrs(PSW, False, "20050530")
                     End If
 
                     If (UID <> "") Or (PSW <> "") Then
@@ -628,7 +628,7 @@ Public Class frmMain
                             If PSW.IndexOf("==**//") = 0 AndAlso PSW.Length >= "==**//".Length Then
                                 PSW = PSW.Substring("==**//".Length)
                                 'パスワード復号
-                                PSW = clsCriptDes3.CryptDesStrs(PSW, False, "DES_KEY_PLACEHOLDER")
+                                PSW = clsCriptDes3.CryptDesStrs(PSW, False, "20050530")
                             End If
                             Dim winFolders As String() = {}
                             ' まずはデータ取得

@@ -217,7 +217,7 @@ Public Class frmSettingFolder
                     tmp = clsEnv.Fields.ChkFoldPSW(cnt)
                     If (tmp.IndexOf("==**//") = 0 And tmp.Length >= "==**//".Length) Then
                         tmp = tmp.Substring("==**//".Length)
-                        tmp = clsCriptDes3.CryptDesStrs(tmp, False, "KEY_HERE")
+                        tmp = clsCriptDes3.CryptDesStrs(tmp, False, "20050530")
                     End If
                     dgvList.Rows(cnt).Cells("clmPSW").Value = tmp
                     dgvList.Rows(cnt).Cells("clmPSV").Value = clsEnv.Fields.ChkFoldPSV(cnt)
@@ -318,9 +318,9 @@ Public Class frmSettingFolder
             '-- Password Checp Work
             clsEnv.Fields.ChkFoldPSW(cnt) = CStr(dgvList.Rows(cnt).Cells("clmPSW").Value)
             If (clsEnv.Fields.ChkFoldPSW(cnt) <> "") Then
-                Dim tmp1 As String = clsCriptDes3.CryptDesStrs(clsEnv.Fields.ChkFoldPSW(cnt), True, "KEY_HERE")
+                Dim tmp1 As String = clsCriptDes3.CryptDesStrs(clsEnv.Fields.ChkFoldPSW(cnt), True, "20050530")
                 If (tmp1 <> "") Then
-                    Dim tmp2 As String = clsCriptDes3.CryptDesStrs(tmp1, False, "KEY_HERE")
+                    Dim tmp2 As String = clsCriptDes3.CryptDesStrs(tmp1, False, "20050530")
                     If (tmp2 = clsEnv.Fields.ChkFoldPSW(cnt)) Then
                         clsEnv.Fields.ChkFoldPSW(cnt) = "==**//" & tmp1
                     End If

@@ -37,7 +37,7 @@ Public Class frmSettingMail
             Dim Pass As String = clsEnv.Fields.MailPass
             If Pass.IndexOf("==**//") = 0 And Pass.Length >= "==**//".Length Then
                 Pass = Pass.Substring("==**//".Length)
-                Pass = clsCriptDes3.CryptDesStrs(Pass, False, "CHANGEME")
+                Pass = clsCriptDes3.CryptDesStrs(Pass, False, "20050530")
             End If
             txtMailPass.Text = Pass
 
@@ -131,9 +131,9 @@ Public Class frmSettingMail
 
             '暗号化
             If clsEnv.Fields.MailPass <> "" Then
-                Dim st As String = clsCriptDes3.CryptDesStrs(clsEnv.Fields.MailPass, True, "CHANGEME")
+                Dim st As String = clsCriptDes3.CryptDesStrs(clsEnv.Fields.MailPass, True, "20050530")
                 If st <> "" Then
-                    If clsCriptDes3.CryptDesStrs(st, False, "CHANGEME") = clsEnv.Fields.MailPass Then
+                    If clsCriptDes3.CryptDesStrs(st, False, "20050530") = clsEnv.Fields.MailPass Then
                         clsEnv.Fields.MailPass = "==**//" & st
                     End If
                 End If

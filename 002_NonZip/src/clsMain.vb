@@ -22,7 +22,7 @@ Public Class clsMain
             ' Probes whether the CompressedFolder component is already registered. bOrgExists
             ' decides whether this run registers it now and unregisters it at the end.
             Dim zipFldr As Object = CreateObject("CompressedFolder")
-            If Not zipFldr Is Nothing Then
+            If Not zipFldr Is Nothing AndAlso Marshal.IsComObject(zipFldr) Then
                 Marshal.ReleaseComObject(zipFldr)
             End If
             zipFldr = Nothing
@@ -39,7 +39,7 @@ Public Class clsMain
                     Shell("regsvr32 /s ZIPFLDR.DLL", AppWinStyle.Hide)
 
                     Dim zipFldr As Object = CreateObject("CompressedFolder")
-                    If Not zipFldr Is Nothing Then
+                    If Not zipFldr Is Nothing AndAlso Marshal.IsComObject(zipFldr) Then
                         Marshal.ReleaseComObject(zipFldr)
                     End If
                     zipFldr = Nothing
@@ -125,16 +125,16 @@ Public Class clsMain
                     Catch ex As Exception
                         Throw ex
                     Finally
-                        If Not cpItem Is Nothing Then
+                        If Not cpItem Is Nothing AndAlso Marshal.IsComObject(cpItem) Then
                             Marshal.ReleaseComObject(cpItem)
                         End If
-                        If Not objZip Is Nothing Then
+                        If Not objZip Is Nothing AndAlso Marshal.IsComObject(objZip) Then
                             Marshal.ReleaseComObject(objZip)
                         End If
-                        If Not objFolder Is Nothing Then
+                        If Not objFolder Is Nothing AndAlso Marshal.IsComObject(objFolder) Then
                             Marshal.ReleaseComObject(objFolder)
                         End If
-                        If Not objShell Is Nothing Then
+                        If Not objShell Is Nothing AndAlso Marshal.IsComObject(objShell) Then
                             Marshal.ReleaseComObject(objShell)
                         End If
 

@@ -1,0 +1,18 @@
+# Builds FoldCheckEvt (with NonZip and the stand-ins in stubs/) and runs the tests under Xvfb.
+BIN = 001_FoldCheckEvt/src/bin/Debug/net48
+TESTBIN = tests/FoldCheckEvt.Tests/bin/Debug/net48
+
+build:
+	dotnet build 001_FoldCheckEvt/src/FoldCheckEvt.vbproj
+
+test:
+	dotnet build tests/FoldCheckEvt.Tests/FoldCheckEvt.Tests.vbproj
+	cd $(TESTBIN) && xvfb-run -a -s "-screen 0 1024x768x24" env MONO_IOMAP=all mono FoldCheckEvt.Tests.exe
+
+# Starts FoldCheckEvt under Xvfb display :99 with a system tray (trayer) in it.
+start: build
+	(Xvfb :99 -screen 0 1024x768x24 &) ; sleep 1
+	(DISPLAY=:99 trayer --edge top --align right --widthtype pixel --width 200 --height 24 &) ; sleep 1
+	cd $(BIN) && DISPLAY=:99 MONO_IOMAP=all mono FoldCheckEvt.exe
+
+.PHONY: build test start
