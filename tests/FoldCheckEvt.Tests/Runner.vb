@@ -27,6 +27,7 @@ Public Class Runner
                 End Try
             Next
         Next
+        Reset()
         Console.WriteLine(passed & " passed, " & failed & " failed")
         Return If(failed = 0, 0, 1)
     End Function
