@@ -28,6 +28,9 @@ Public Class Runner
             Next
         Next
         Reset()
+        ' Finalizers of the disposed tray icons run now, while the display is still open.
+        GC.Collect()
+        GC.WaitForPendingFinalizers()
         Console.WriteLine(passed & " passed, " & failed & " failed")
         Return If(failed = 0, 0, 1)
     End Function
@@ -35,6 +38,7 @@ Public Class Runner
     ''' <summary>A fresh program folder: no settings, licence, data or logs, and no open forms.</summary>
     Public Shared Sub Reset()
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            If TypeOf f Is frmMain Then CType(f, frmMain).nicMain.Visible = False
             f.Dispose()
         Next
         Global.FoldCheckEvt.My.MyProject.Forms.frmMain = Nothing
