@@ -51,10 +51,10 @@ Partial Public Class clsWinFolderList
                 ElseIf IO.Directory.Exists(ipath) Then
                     ReDim Preserve flist(UBound(flist) + 1)
                     flist(UBound(flist)) = ipath
-                    ' The trailing backslash marks this entry as a folder for the conversion loop
+                    ' The trailing separator marks this entry as a folder for the conversion loop
                     ' below.
-                    If flist(UBound(flist)).Substring(flist(UBound(flist)).Length - 1) <> "\" Then
-                        flist(UBound(flist)) = flist(UBound(flist)) + "\"
+                    If flist(UBound(flist)).Substring(flist(UBound(flist)).Length - 1) <> IO.Path.DirectorySeparatorChar Then
+                        flist(UBound(flist)) = flist(UBound(flist)) + IO.Path.DirectorySeparatorChar
                     End If
                     '検索実行
                     Call GetFolderList_Sub(ipath, e, sfd, flist)
@@ -84,7 +84,7 @@ Partial Public Class clsWinFolderList
                     End If
                 End If
                 Try
-                    If flist(l).Substring(flist(l).Length - 1) <> "\" Then
+                    If flist(l).Substring(flist(l).Length - 1) <> IO.Path.DirectorySeparatorChar Then
                         fi = New IO.FileInfo(flist(l))
                         ' A write time at or before 1900 aborts the whole listing rather than
                         ' recording an unusable time.
@@ -164,7 +164,7 @@ Partial Public Class clsWinFolderList
             ' follow each folder only when sfd is True.
             For i = 0 To UBound(dgList)
                 ReDim Preserve flist(UBound(flist) + 1)
-                flist(UBound(flist)) = dgList(i).FullName + "\"
+                flist(UBound(flist)) = dgList(i).FullName + IO.Path.DirectorySeparatorChar
                 If sfd Then
                     ReDim wl(-1)
                     Call GetFolderList_Sub(dgList(i).FullName, ext, sfd, wl)

@@ -41,7 +41,7 @@ Module modJUDG
     ''----------------------------------------------------
     Public Function ReadTextFile(ByVal fpath As String, ByVal ln As Integer, ByVal bin As Boolean, ByRef mx As Integer) As String
 
-        Dim lines() As String = ({})
+        Dim lines() As String = {}
         Dim chkStr As String = ""
         Dim reader As System.IO.BinaryReader = Nothing
         Dim stream As System.IO.Stream = Nothing

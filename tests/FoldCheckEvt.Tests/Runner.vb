@@ -27,7 +27,7 @@ Public Class Runner
                 End Try
             Next
         Next
-        Reset()
+        If Environment.GetEnvironmentVariable("KEEP") = "" Then Reset()
         ' Finalizers of the disposed tray icons run now, while the display is still open.
         GC.Collect()
         GC.WaitForPendingFinalizers()
