@@ -77,9 +77,9 @@ Public Class Runner
             If f.GetType().Name <> "MessageBoxForm" OrElse Not f.Visible Then Continue For
             Dialogs.Add(CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)).Trim())
             Dim want As String = If(answers.Count > 0, answers.Dequeue(), "OK")
-            For Each b As Button In f.Controls.OfType(Of Button)()
-                If b.Text.Replace("&", "") = want Then b.PerformClick()
-            Next
+            Dim button As Button = f.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = want)
+            Console.WriteLine("  dialog: " & Dialogs.Last() & " -> " & If(button Is Nothing, "closed", want))
+            If button Is Nothing Then f.Close() Else button.PerformClick()
         Next
     End Sub
 
