@@ -4,15 +4,18 @@ TESTBIN = tests/FoldCheckEvt.Tests/bin/Debug/net48
 
 build:
 	dotnet build 001_FoldCheckEvt/src/FoldCheckEvt.vbproj
+	dotnet build stubs/RegisterTxt/RegisterTxt.vbproj
 
 test:
 	dotnet build tests/FoldCheckEvt.Tests/FoldCheckEvt.Tests.vbproj
 	cd $(TESTBIN) && xvfb-run -a -s "-screen 0 1024x768x24" env MONO_IOMAP=all mono FoldCheckEvt.Tests.exe
 
-# Starts FoldCheckEvt under Xvfb display :99 with a system tray (trayer) in it.
+# Starts FoldCheckEvt under Xvfb display :99 with a system tray (trayer) in it, the stand-ins of
+# stubs/bin on PATH and the stand-in editor registered for .txt.
 start: build
+	mono stubs/RegisterTxt/bin/Debug/net48/RegisterTxt.exe $(CURDIR)/stubs/bin/texteditor
 	(Xvfb :99 -screen 0 1024x768x24 &) ; sleep 1
 	(DISPLAY=:99 trayer --edge top --align right --widthtype pixel --width 200 --height 24 &) ; sleep 1
-	cd $(BIN) && DISPLAY=:99 MONO_IOMAP=all mono FoldCheckEvt.exe
+	cd $(BIN) && PATH=$(CURDIR)/stubs/bin:$$PATH DISPLAY=:99 MONO_IOMAP=all mono FoldCheckEvt.exe
 
 .PHONY: build test start
