@@ -44,7 +44,8 @@ Public Class NonMailClass
             Dim builder As New MimeKit.BodyBuilder()
             builder.TextBody = body
             For Each file As String In files.Split(New String() {vbCrLf}, StringSplitOptions.RemoveEmptyEntries)
-                builder.Attachments.Add(file)
+                ' The paths are Windows-style ("Dat\...\a.txt"): the name is what follows the last separator.
+                builder.Attachments.Add(file.Substring(file.LastIndexOfAny({"\"c, "/"c}) + 1), System.IO.File.ReadAllBytes(file))
             Next
             msg.Body = builder.ToMessageBody()
 
