@@ -2,11 +2,14 @@
 BIN = 001_FoldCheckEvt/src/bin/Debug/net48
 TESTBIN = tests/FoldCheckEvt.Tests/bin/Debug/net48
 
-build:
+build: stubs/wininet/libwininet.so
 	dotnet build 001_FoldCheckEvt/src/FoldCheckEvt.vbproj
 	dotnet build stubs/RegisterTxt/RegisterTxt.vbproj
 
-test:
+stubs/wininet/libwininet.so: stubs/wininet/wininet.c
+	gcc -Wall -shared -fPIC -o $@ $< -lcurl
+
+test: stubs/wininet/libwininet.so
 	dotnet build tests/FoldCheckEvt.Tests/FoldCheckEvt.Tests.vbproj
 	cd $(TESTBIN) && xvfb-run -a -s "-screen 0 1024x768x24" env MONO_IOMAP=all mono FoldCheckEvt.Tests.exe
 

@@ -215,11 +215,11 @@ Public Class clsFtp
         ' Through a proxy, the login becomes user@server and the connection goes to the proxy
         ' host. Any port is then taken from the proxy string.
         If strProxy <> "" Then
-            lngInternetOpen = InternetOpen("WININET", INTERNET_OPEN_TYPE_PROXY, strProxy, vbNullString, 0)
+            lngInternetOpen = InternetOpen("WININET", INTERNET_OPEN_TYPE_PROXY, strProxy, "", 0)
             strUser = strUser & "@" & strServer
             strServer = strProxy
         Else
-            lngInternetOpen = InternetOpen("WININET", INTERNET_OPEN_TYPE_DIRECT, vbNullString, vbNullString, 0)
+            lngInternetOpen = InternetOpen("WININET", INTERNET_OPEN_TYPE_DIRECT, "", "", 0)
         End If
 
         If lngInternetOpen = 0 Then
@@ -743,10 +743,10 @@ L0:
         ' Only this code carries a server reply. For other codes the formatted message is the
         ' whole description.
         If lngDllError = ERROR_INTERNET_EXTENDED_ERROR Then
-            ' First call passes no buffer to get the required length of the server's last response
-            ' text. The second call reads that text into a buffer one character longer than the
+            ' First call passes an empty buffer to get the required length of the server's last
+            ' response text (Mono cannot pass Nothing to these Declare strings). The second call reads that text into a buffer one character longer than the
             ' length.
-            InternetGetLastResponseInfo(lngCharRet, vbNullString, lngLenBuff)
+            InternetGetLastResponseInfo(lngCharRet, "", lngLenBuff)
 
             Dim dllError As String
 

@@ -122,7 +122,7 @@ Partial Public Class clsFtpFolderList
             If abf = True Then
                 For i As Integer = 0 To flist.Length - 1
                     Dim st() As String = Split(flist(i), vbTab)
-                    sort1(i) = "ftp://" & drive & st(0) & vbTab & st(1) & vbTab & st(2)
+                    sort1(i) = ipath.Substring(0, ipath.IndexOf("/", ("ftp://").Length)) & st(0) & vbTab & st(1) & vbTab & st(2)
                 Next
             Else
                 For i As Integer = 0 To flist.Length - 1
@@ -582,10 +582,10 @@ Partial Public Class clsFtpFolderList
     '------------------------------------------------------------
     Private Shared Function IsInsideFolder(ByVal baseDir As String, ByVal target As String) As Boolean
         Try
-            Dim b As String = Path.GetFullPath(baseDir).TrimEnd("\"c, "/"c) & "\"
+            Dim b As String = Path.GetFullPath(baseDir).TrimEnd("\"c, "/"c) & Path.DirectorySeparatorChar
             Dim t As String = Path.GetFullPath(target)
             Return t.StartsWith(b, StringComparison.OrdinalIgnoreCase) _
-                OrElse (t.TrimEnd("\"c, "/"c) & "\").Equals(b, StringComparison.OrdinalIgnoreCase)
+                OrElse (t.TrimEnd("\"c, "/"c) & Path.DirectorySeparatorChar).Equals(b, StringComparison.OrdinalIgnoreCase)
         Catch ex As Exception
             Return False
         End Try
