@@ -13,9 +13,9 @@ Public Class MailServer
     Private ReadOnly listener As Net.Sockets.TcpListener
     Private ReadOnly pop As Boolean
 
-    Public Sub New(ByVal pop3 As Boolean)
+    Public Sub New(ByVal pop3 As Boolean, Optional ByVal fixedPort As Integer = 0)
         pop = pop3
-        listener = New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        listener = New Net.Sockets.TcpListener(Net.IPAddress.Loopback, fixedPort)
         listener.Start()
         Port = CType(listener.LocalEndpoint, Net.IPEndPoint).Port
         Dim t As New Threading.Thread(AddressOf Serve)

@@ -11,6 +11,22 @@ Public Class Runner
 
     <STAThread()>
     Public Shared Function Main(ByVal args() As String) As Integer
+        If args.Length = 1 AndAlso args(0) = "--mail-servers" Then
+            ' For a try by hand: the tests' SMTP and POP3 servers on 127.0.0.1:2525 and :2110.
+            Dim servers() As MailServer = {New MailServer(False, 2525), New MailServer(True, 2110)}
+            Console.WriteLine("SMTP 127.0.0.1:2525, POP3 127.0.0.1:2110, user " & MailServer.User & ", password " & MailServer.Password)
+            Dim lists() As List(Of String) = {servers(1).Events, servers(0).Events, servers(0).Messages}
+            Dim shown(2) As Integer
+            Do
+                Threading.Thread.Sleep(500)
+                For i As Integer = 0 To 2
+                    For Each line As String In lists(i).Skip(shown(i)).ToList()
+                        Console.WriteLine(line)
+                        shown(i) += 1
+                    Next
+                Next
+            Loop
+        End If
         Dim passed As Integer = 0, failed As Integer = 0
         dialogTimer.Start()
         For Each t As Type In GetType(Runner).Assembly.GetTypes().Where(Function(x) x.IsPublic AndAlso x IsNot GetType(Runner)).OrderBy(Function(x) x.Name)
@@ -27,7 +43,7 @@ Public Class Runner
                 End Try
             Next
         Next
-        If Environment.GetEnvironmentVariable("KEEP") = "" Then Reset()
+        Reset()
         ' Finalizers of the disposed tray icons run now, while the display is still open.
         GC.Collect()
         GC.WaitForPendingFinalizers()
