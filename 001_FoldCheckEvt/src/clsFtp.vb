@@ -743,9 +743,9 @@ L0:
         ' Only this code carries a server reply. For other codes the formatted message is the
         ' whole description.
         If lngDllError = ERROR_INTERNET_EXTENDED_ERROR Then
-            ' First call passes an empty buffer to get the required length of the server's last
-            ' response text (Mono cannot pass Nothing to these Declare strings). The second call reads that text into a buffer one character longer than the
-            ' length.
+            ' First call passes an empty buffer (Mono cannot pass Nothing to these Declare
+            ' strings) to get the required length of the server's last response text. The second
+            ' call reads that text into a buffer one character longer than the length.
             InternetGetLastResponseInfo(lngCharRet, "", lngLenBuff)
 
             Dim dllError As String
