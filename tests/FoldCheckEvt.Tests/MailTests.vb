@@ -1,10 +1,10 @@
 ''' <summary>Jobs 10 and 12: mail through tmrMain_Tick, sent by NonMailClass to the loopback servers.</summary>
 Public Class MailTests
     Public Shared Function Mailing(ByVal auth As String, Optional ByVal adu As String = "ADD,UPD,DEL") As FolderCheckTests
-        Dim smtp As New MailServer(False)
+        Smtp = New MailServer(False)
         clsEnv.Fields.MailAuth = auth
         clsEnv.Fields.MailSmtpSvr = "127.0.0.1"
-        clsEnv.Fields.MailSmtpPrt = CStr(smtp.Port)
+        clsEnv.Fields.MailSmtpPrt = CStr(Smtp.Port)
         clsEnv.Fields.MailUser = MailServer.User
         clsEnv.Fields.MailPass = "==**//" & clsCriptDes3.CryptDesStrs(MailServer.Password, True, "20050530")
         clsEnv.Fields.MailFrom = "fce@example.com"
@@ -13,11 +13,11 @@ Public Class MailTests
         Dim check As New FolderCheckTests
         check.Watch(adu)
         clsEnv.Fields.ChkFoldMAL(0) = True
-        Servers(check) = smtp
         Return check
     End Function
 
-    Public Shared Servers As New Dictionary(Of FolderCheckTests, MailServer)
+    ''' <summary>The SMTP server of the last Mailing.</summary>
+    Public Shared Smtp As MailServer
 
     Public Sub TestChangeIsMailedWithBodyAndAttachments()
         Dim check As FolderCheckTests = Mailing("SMTP AUTH LOGIN")
@@ -26,9 +26,8 @@ Public Class MailTests
         check.Tick()
         FolderCheckTests.Put("a.txt", "line1" & vbCrLf & "line2" & vbCrLf)
         check.Tick()
-        Dim smtp As MailServer = Servers(check)
-        Assert.Equal({"AUTH LOGIN ok"}, smtp.Events)
-        Dim msg As MimeKit.MimeMessage = MimeKit.MimeMessage.Load(New MemoryStream(Text.Encoding.UTF8.GetBytes(smtp.Messages.Single())))
+        Assert.Equal({"AUTH LOGIN ok"}, Smtp.Events)
+        Dim msg As MimeKit.MimeMessage = MimeKit.MimeMessage.Load(New MemoryStream(Text.Encoding.UTF8.GetBytes(Smtp.Messages.Single())))
         Assert.Equal(clsEnv.Fields.MailTitle, msg.Subject)
         Dim body As String = msg.TextBody.Replace(vbCrLf, vbLf)
         Assert.StartsWith("Watched files changed." & vbLf & "(UPD)" & FolderCheckTests.Dir & "a.txt,", body)
@@ -48,8 +47,8 @@ Public Class MailTests
             Dim check As FolderCheckTests = Mailing(auth, "ADD,UPD,DEL,NON")
             check.Tick()
             check.Tick()
-            Assert.Equal({"AUTH " & auth.Substring(10) & " ok"}, Servers(check).Events)
-            Assert.Contains(clsEnv.Fields.NoneADUMsg & FolderCheckTests.Dir, Servers(check).Messages.Single())
+            Assert.Equal({"AUTH " & auth.Substring(10) & " ok"}, Smtp.Events)
+            Assert.Contains(clsEnv.Fields.NoneADUMsg & FolderCheckTests.Dir, Smtp.Messages.Single())
         Next
 
         Runner.Reset()
@@ -60,8 +59,8 @@ Public Class MailTests
         popCheck.Tick()
         popCheck.Tick()
         Assert.Equal({"PASS ok", "STAT"}, pop.Events.Take(2))
-        Assert.Empty(Servers(popCheck).Events)
-        Assert.Single(Servers(popCheck).Messages)
+        Assert.Empty(Smtp.Events)
+        Assert.Single(Smtp.Messages)
     End Sub
 
     Public Sub TestMissingMailSettingIsLogged()
@@ -70,6 +69,6 @@ Public Class MailTests
         check.Tick()
         check.Tick()
         Assert.Contains("clsMail.MySendMail-Error Mail Settings", File.ReadAllText(Runner.AppPath & "Log\TraceLog" & Now.ToString("dd") & ".log"))
-        Assert.Empty(Servers(check).Messages)
+        Assert.Empty(Smtp.Messages)
     End Sub
 End Class
