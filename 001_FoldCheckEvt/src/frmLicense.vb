@@ -1,7 +1,7 @@
 Public Class frmLicense
 
     ''' <summary>
-    ''' License.dat (程序フォルダ) の1行目を表示する
+    ''' License.dat (実行フォルダ) の1行目を表示する
     ''' </summary>
     Private Sub frmLicense_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim className As String
@@ -12,8 +12,8 @@ Public Class frmLicense
 
         Try
             txtLicense.Text = ""
-            If System.IO.File.Exists(LicensePath()) Then
-                Using sr As New System.IO.StreamReader(LicensePath(), System.Text.Encoding.GetEncoding("Shift-JIS"))
+            If System.IO.File.Exists(clsMain.AppPath & "License.dat") Then
+                Using sr As New System.IO.StreamReader(clsMain.AppPath & "License.dat", System.Text.Encoding.GetEncoding("Shift-JIS"))
                     txtLicense.Text = sr.ReadLine()
                 End Using
             End If
@@ -44,7 +44,7 @@ Public Class frmLicense
             End If
             Application.DoEvents()
 
-            Using sw As New System.IO.StreamWriter(LicensePath(), False, System.Text.Encoding.GetEncoding("Shift-JIS"))
+            Using sw As New System.IO.StreamWriter(clsMain.AppPath & "License.dat", False, System.Text.Encoding.GetEncoding("Shift-JIS"))
                 sw.WriteLine(txtLicense.Text)
             End Using
 
@@ -62,10 +62,6 @@ Public Class frmLicense
         End Try
 
     End Sub
-
-    Private Function LicensePath() As String
-        Return System.AppDomain.CurrentDomain.BaseDirectory & "License.dat"
-    End Function
 
     ''' <summary>
     ''' システムエラー発生時の対応を行う
