@@ -36,7 +36,7 @@ Public Class clsMain
         Try
             Try
                 If bOrgExists = False Then
-                    Shell("regsvr32 /s ZIPFLDR.DLL", AppWinStyle.Hide)
+                    Shell("regsvr32 /s ZIPFLDR.DLL", AppWinStyle.Hide, True)
 
                     Dim zipFldr As Object = CreateObject("CompressedFolder")
                     If Not zipFldr Is Nothing AndAlso Marshal.IsComObject(zipFldr) Then
@@ -56,7 +56,7 @@ Public Class clsMain
 
 
                 Dim zipFile As String = System.IO.Path.GetFullPath(cmds(1))
-                Dim srcDir As String = System.IO.Path.GetFullPath(cmds(2))
+                Dim srcDir As String = System.IO.Path.GetFullPath(cmds(2)).TrimEnd("\"c, "/"c)
 
                 Dim sw As StreamWriter = Nothing
                 Try
@@ -93,17 +93,15 @@ Public Class clsMain
 
                         '非同期的な処理が行われるため進捗を表す値が変化しなくなるまで待ち合わせる
                         Dim i As Integer = 0
-                        Dim curLen As Integer = 0
-                        Dim tmpLen As Integer = 0
+                        Dim curLen As Long = 0
+                        Dim tmpLen As Long = 0
                         While (True)
                             System.Threading.Thread.Sleep(100)
                             i += 1
 
                             Try
                                 Dim cpZipFile As FileInfo = New FileInfo(zipFile)
-                                ' CInt overflows for files over 2 GB. The error is swallowed and
-                                ' the loop then runs until the timeout.
-                                tmpLen = CInt(cpZipFile.Length)
+                                tmpLen = cpZipFile.Length
 
                                 'ZIPヘッダの分以上になり、値が変化しなくなったら終了
                                 If tmpLen > ZipHdr.Length AndAlso curLen = tmpLen Then
@@ -115,9 +113,9 @@ Public Class clsMain
                             End Try
 
                             ' 600 ticks of 100 ms is about 60 seconds. Past that the loop gives up
-                            ' without raising an error.
+                            ' with an error, so the unfinished ZIP is removed.
                             If i >= (60 * 10) Then
-                                Exit While
+                                Throw New System.Exception("ZIP copy did not finish in 60 seconds...")
                             End If
                         End While
 
