@@ -72,25 +72,25 @@ Public Class clsFolderCompare
                                 If lp1date = Date.MinValue And lp2date = Date.MinValue Then
                                     'どちらも日付なし。
                                 ElseIf lp1date = Date.MinValue And lp2date <> Date.MinValue Then
-                                    compareResult = 1
+                                    compareResult = 3
                                 ElseIf lp1date <> Date.MinValue And lp2date = Date.MinValue Then
-                                    compareResult = 2
+                                    compareResult = 3
                                 ElseIf lp1date.AddSeconds(-dtg) > lp2date Or lp1date.AddSeconds(dtg) < lp2date Then
                                     compareResult = 3
                                 End If
                             End If
                             ''   選択フラグのサイズ判断
                             If compareResult = 0 AndAlso (dsf And 2) = 2 Then
-                                Dim lp1size As Integer = -1
-                                Dim lp2size As Integer = -1
-                                If IsNumeric(flist1vw(2)) Then lp1size = CInt(flist1vw(2))
-                                If IsNumeric(flist2vw(2)) Then lp2size = CInt(flist2vw(2))
+                                Dim lp1size As Long = -1
+                                Dim lp2size As Long = -1
+                                If IsNumeric(flist1vw(2)) Then lp1size = CLng(flist1vw(2))
+                                If IsNumeric(flist2vw(2)) Then lp2size = CLng(flist2vw(2))
                                 If lp1size < 0 And lp2size < 0 Then
                                     'どちらも不明なので何もしない
                                 ElseIf lp1size < 0 And lp2size >= 0 Then
-                                    compareResult = 1
+                                    compareResult = 3
                                 ElseIf lp1size >= 0 And lp2size < 0 Then
-                                    compareResult = 2
+                                    compareResult = 3
                                 ElseIf lp1size <> lp2size Then
                                     compareResult = 3
                                 End If

@@ -19,7 +19,7 @@ Public Class clsFtp
     Private Declare Function FtpCreateDirectory Lib "wininet.dll" Alias "FtpCreateDirectoryA" (ByVal hFtpSession As Integer, ByVal lpszDirectory() As Byte) As Integer
     Private Declare Function FtpRemoveDirectory Lib "wininet.dll" Alias "FtpRemoveDirectoryA" (ByVal hFtpSession As Integer, ByVal lpszDirectory() As Byte) As Integer
 
-    Private Declare Function FtpFindFirstFile Lib "wininet.dll" Alias "FtpFindFirstFileA" (ByVal hFtpSession As Integer, ByVal lpszSearchFile As String, ByRef lpFindFileData As WIN32_FIND_DATA, ByVal dwFlags As Integer, ByVal dwContent As Integer) As Integer
+    Private Declare Function FtpFindFirstFile Lib "wininet.dll" Alias "FtpFindFirstFileA" (ByVal hFtpSession As Integer, ByVal lpszSearchFile() As Byte, ByRef lpFindFileData As WIN32_FIND_DATA, ByVal dwFlags As Integer, ByVal dwContent As Integer) As Integer
     Private Declare Function InternetFindNextFile Lib "wininet.dll" Alias "InternetFindNextFileA" (ByVal hFind As Integer, ByRef lpvFindData As WIN32_FIND_DATA) As Integer
 
     Private Declare Function FtpGetFile Lib "wininet.dll" Alias "FtpGetFileA" (ByVal hFtpSession As Integer, ByVal lpszRemoteFile() As Byte, ByVal lpszNewFile As String, ByVal fFailIfExists As Boolean, ByVal dwFlagsAndAttributes As Integer, ByVal dwFlags As Integer, ByVal dwContext As Integer) As Integer
@@ -431,7 +431,7 @@ L0:
 
         ' RELOAD plus NO_CACHE_WRITE makes every listing come from the server, not from the
         ' WinINet cache.
-        lngFindHandle = FtpFindFirstFile(lngInternetConnect, strPath, wfd, INTERNET_FLAG_RELOAD + INTERNET_FLAG_NO_CACHE_WRITE, 0)
+        lngFindHandle = FtpFindFirstFile(lngInternetConnect, ChgFlNmCodeToFtp(strPath), wfd, INTERNET_FLAG_RELOAD + INTERNET_FLAG_NO_CACHE_WRITE, 0)
 
         ' If the pattern matches nothing, FtpFindFirstFile reports ERROR_NO_MORE_FILES. That gives
         ' an empty array with no error.
@@ -516,7 +516,7 @@ L0:
         ReDim wfd.cFileName(MAX_PATH - 1)
         ReDim wfd.cAlternate(13)
 
-        lngFindHandle = FtpFindFirstFile(lngInternetConnect, strPath, wfd, INTERNET_FLAG_RELOAD + INTERNET_FLAG_NO_CACHE_WRITE, 0)
+        lngFindHandle = FtpFindFirstFile(lngInternetConnect, ChgFlNmCodeToFtp(strPath), wfd, INTERNET_FLAG_RELOAD + INTERNET_FLAG_NO_CACHE_WRITE, 0)
 
         If lngFindHandle = 0 Then
             If Err.LastDllError <> ERROR_NO_MORE_FILES Then
@@ -540,7 +540,7 @@ L0:
         ' Each entry has the form name TAB "yyyy/MM/dd HH:mm:ss" TAB size, for example "logs/" TAB
         ' time TAB "0".
         aux(UBound(aux)) &= vbTab & GetStrDTime(wfd.ftLastWriteTime)
-        aux(UBound(aux)) &= vbTab & wfd.nFileSizeLow
+        aux(UBound(aux)) &= vbTab & (CLng(wfd.nFileSizeHigh) * &H100000000L + (wfd.nFileSizeLow And &HFFFFFFFFL))
 
         FtpDir = aux
 
@@ -561,7 +561,7 @@ L0:
                 aux(UBound(aux)) &= "/"
             End If
             aux(UBound(aux)) &= vbTab & GetStrDTime(wfd.ftLastWriteTime)
-            aux(UBound(aux)) &= vbTab & wfd.nFileSizeLow
+            aux(UBound(aux)) &= vbTab & (CLng(wfd.nFileSizeHigh) * &H100000000L + (wfd.nFileSizeLow And &HFFFFFFFFL))
 
             FtpDir = aux
         Loop

@@ -31,7 +31,7 @@ Partial Public Class clsFtpFolderList
                 e = Split(ext, ",")
                 For i As Integer = 0 To e.Length - 1
                     e(i) = e(i).ToLower()
-                    If e(i).Substring(0, 1) <> "." Then
+                    If e(i) <> "" AndAlso e(i).Substring(0, 1) <> "." Then
                         e(i) = "." & e(i)
                     End If
                 Next
@@ -107,6 +107,9 @@ Partial Public Class clsFtpFolderList
                     flist(UBound(flist)) = cp & vbTab & vbTab
                 End If
             Catch ex As Exception
+                ' A path that cannot be entered lists as empty, as a missing local folder does. A
+                ' listing that fails is an error, not an empty folder.
+                If ex.Message.IndexOf("FtpDir Error") = 0 Then Throw
             End Try
 
             ftpObj.FtpCd(dir1)

@@ -52,6 +52,7 @@ Public Class clsMail
                 Dim val As Object
                 Dim mailto As String
                 Dim user As String
+                Dim pass As String
                 Dim auth As String
                 If clsEnv.Fields.MailAuth = "POP before SMTP" Then
                     val = NonMail.PopRecv(clsEnv.Fields.MailPopSvr, _
@@ -87,14 +88,15 @@ Public Class clsMail
                     Case "POP before SMTP"
                 End Select
                 user = clsEnv.Fields.MailUser
+                pass = SmtpPass
                 If auth = "" Then
                     user = ""
-                    SmtpPass = ""
+                    pass = ""
                 End If
                 rtn = NonMail.SmtpSend(clsEnv.Fields.MailSmtpSvr, _
                                        clsEnv.Fields.MailSmtpPrt, _
                                        user, _
-                                       SmtpPass, _
+                                       pass, _
                                        clsEnv.Fields.MailFrom, _
                                        mailto, _
                                        clsEnv.Fields.MailTitle, _

@@ -78,13 +78,13 @@ Public Class clsUtil
                         If s <> " " Then
                             If i = 0 Or (i - 1 > 0 AndAlso (args.Substring(i - 1, 1) = " " Or _
                                              args.Substring(i - 1, 1) = """")) Then
-                                args2 &= "<"""
+                                args2 &= """"
                             End If
                             args2 &= s
                             If (i + 1 < args.Length - 1 AndAlso (args.Substring(i + 1, 1) = " " Or _
                                                  args.Substring(i + 1, 1) = """")) Or _
                                (i = args.Length - 1) Then
-                                args2 &= """>"
+                                args2 &= """"
                             End If
                         Else
                             If args2.Length > 0 AndAlso args2.Substring(args2.Length - 1, 1) <> " " Then
@@ -104,6 +104,7 @@ Public Class clsUtil
         If wait Then
             hT.WaitForExit()
         End If
+        If Not hT Is Nothing Then hT.Dispose()
         hT = Nothing
         st = Nothing
     End Sub

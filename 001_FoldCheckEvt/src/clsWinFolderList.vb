@@ -27,12 +27,13 @@ Partial Public Class clsWinFolderList
             ReDim e(-1)
 
             ' Each extension is lowercased and given a leading dot, so "TXT,.log" becomes ".txt"
-            ' and ".log". An entry of "." alone matches only names that contain no dot.
+            ' and ".log". An entry of "." alone matches only names that contain no dot, and an empty
+            ' entry, as in "txt,", matches nothing.
             If ext <> "" Then
                 e = Split(ext, ",")
                 For l = 0 To e.Length - 1
                     e(l) = e(l).ToLower
-                    If e(l).Substring(0, 1) <> "." Then
+                    If e(l) <> "" AndAlso e(l).Substring(0, 1) <> "." Then
                         e(l) = "." + e(l)
                     End If
                 Next

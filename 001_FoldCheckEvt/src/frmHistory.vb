@@ -497,8 +497,9 @@ Public Class frmHistory
                     '実行可能ファイルの置かれているフォルダを取得
                     Dim mrulist As String = CType(regkey.GetValue("MRUList"), String)
                     ' The first character of MRUList names the value that holds the most recently
-                    ' used program. A missing MRUList throws and falls through to the class lookup
-                    ' below.
+                    ' used program. A missing MRUList closes the key, then throws and falls through
+                    ' to the class lookup below.
+                    If mrulist = "" Then regkey.Close()
                     ap_path = CType(regkey.GetValue(mrulist.Substring(0, 1)), String)
                     regkey.Close()
                 Else

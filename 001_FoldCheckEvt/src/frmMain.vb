@@ -62,6 +62,7 @@ Public Class frmMain
 
             Try
                 ' Tmp. フォルダー削除
+                TmpPath = clsMain.AppPath & "Tmp"
                 If (IO.Directory.Exists(TmpPath) = True) Then
                     Call clsUtil.DeleteDirectory(TmpPath)
                 End If
@@ -853,11 +854,11 @@ Public Class frmMain
                                             If exec <> "" Then
                                                 Try
                                                     If Bool_Exc2 = True Then
-                                                        Dim winStyle As AppWinStyle = AppWinStyle.Hide
+                                                        Dim winStyle As ProcessWindowStyle = ProcessWindowStyle.Hidden
                                                         If clsEnv.Fields.ChkFoldCMI(idx) = True Then
-                                                            winStyle = AppWinStyle.NormalFocus
+                                                            winStyle = ProcessWindowStyle.Normal
                                                         End If
-                                                        Call clsUtil.MyShell(exec, CType(winStyle, System.Diagnostics.ProcessWindowStyle), False)
+                                                        Call clsUtil.MyShell(exec, winStyle, False)
                                                         System.Windows.Forms.Application.DoEvents()
                                                         Bool_Exc1 = True
                                                     End If
@@ -1077,11 +1078,11 @@ Public Class frmMain
                                                 exec = exec.Replace("%N%", """""")
                                                 exec = exec.Replace("%O%", """""")
                                                 exec = exec.Replace("%D%", """""")
-                                                Dim winStyle As AppWinStyle = AppWinStyle.Hide
+                                                Dim winStyle As ProcessWindowStyle = ProcessWindowStyle.Hidden
                                                 If clsEnv.Fields.ChkFoldCMI(idx) = True Then
-                                                    winStyle = AppWinStyle.NormalFocus
+                                                    winStyle = ProcessWindowStyle.Normal
                                                 End If
-                                                Call clsUtil.MyShell(exec, CType(winStyle, System.Diagnostics.ProcessWindowStyle), False)
+                                                Call clsUtil.MyShell(exec, winStyle, False)
                                                 System.Windows.Forms.Application.DoEvents()
                                                 Bool_Exc1 = True
                                             Catch ex As Exception

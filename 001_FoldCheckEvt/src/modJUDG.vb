@@ -88,6 +88,9 @@ Module modJUDG
                 Exit Function
             End If
 
+            ' A byte order mark that the decoder kept is not part of the first line.
+            If allText.Length > 0 AndAlso allText(0) = ChrW(&HFEFF) Then allText = allText.Substring(1)
+
             ' Order matters. CRLF becomes LF first so that its CR is not turned into a second
             ' break, then a lone CR becomes LF, then every LF becomes CRLF. Example: a CR LF b CR
             ' c LF gives the lines a, b and c, plus a final empty element from Split.
@@ -318,32 +321,32 @@ Module modJUDG
                 ' An ESC with fewer than two bytes after it scores nothing.
                 If i <= UBound(bytCode) - 2 Then
                     ' ESC + ( +  B
-                    If bytCode(i + 1) = &H28 And bytCode(i + 1) <= &H42 Then
+                    If bytCode(i + 1) = &H28 And bytCode(i + 2) = &H42 Then
                         jm = JISMODE.asci
                         jio += Multi_ByteWeight * 3
                         i = i + 2
                         ' ESC + ( +  J
-                    ElseIf bytCode(i + 1) = &H28 And bytCode(i + 1) <= &H4A Then
+                    ElseIf bytCode(i + 1) = &H28 And bytCode(i + 2) = &H4A Then
                         jm = JISMODE.roma
                         jio += Multi_ByteWeight * 3
                         i = i + 2
                         ' ESC + ( +  I
-                    ElseIf bytCode(i + 1) = &H28 And bytCode(i + 1) <= &H49 Then
+                    ElseIf bytCode(i + 1) = &H28 And bytCode(i + 2) = &H49 Then
                         jm = JISMODE.kana
                         jio += Multi_ByteWeight * 3
                         i = i + 2
                         ' ESC + $ +  @
-                    ElseIf bytCode(i + 1) = &H24 And bytCode(i + 1) <= &H40 Then
+                    ElseIf bytCode(i + 1) = &H24 And bytCode(i + 2) = &H40 Then
                         jm = JISMODE.kanO
                         jio += Multi_ByteWeight * 3
                         i = i + 2
                         ' ESC + $ +  B
-                    ElseIf bytCode(i + 1) = &H24 And bytCode(i + 1) <= &H42 Then
+                    ElseIf bytCode(i + 1) = &H24 And bytCode(i + 2) = &H42 Then
                         jm = JISMODE.kanN
                         jio += Multi_ByteWeight * 3
                         i = i + 2
                         ' ESC + $ +  D
-                    ElseIf bytCode(i + 1) = &H24 And bytCode(i + 1) <= &H44 Then
+                    ElseIf bytCode(i + 1) = &H24 And bytCode(i + 2) = &H44 Then
                         jm = JISMODE.kanH
                         jio += Multi_ByteWeight * 3
                         i = i + 2
@@ -368,7 +371,7 @@ Module modJUDG
                         End If
                     Case JISMODE.kanO, JISMODE.kanN, JISMODE.kanH
                         If i <= UBound(bytCode) - 1 Then
-                            If bytCode(i) >= &H21 And bytCode(i) <= &H7E And (bytCode(i - 1) >= &H21 And bytCode(i - 1) <= &H7E) Then
+                            If bytCode(i) >= &H21 And bytCode(i) <= &H7E And (bytCode(i + 1) >= &H21 And bytCode(i + 1) <= &H7E) Then
                                 jio += Multi_ByteWeight * 2
                                 i = i + 1
                             End If

@@ -72,8 +72,24 @@ Module modLog
                 File.Delete(strPreLogFile)
             End If
 
+            ' The user and password of an ftp://user:password@host/ path go to their own fields,
+            ' and the password is logged encrypted as the settings keep it ("==**//" + cipher).
+            Dim fpath As String = fcomp(1)
+            Dim i As Integer = fpath.IndexOf("/", ("ftp://").Length)
+            If fpath.IndexOf("ftp://") = 0 AndAlso i > 0 AndAlso fpath.LastIndexOf("@", i) >= 0 Then
+                Dim login As String = fpath.Substring(("ftp://").Length, fpath.LastIndexOf("@", i) - ("ftp://").Length)
+                fpath = "ftp://" & fpath.Substring(fpath.LastIndexOf("@", i) + 1)
+                If uid = "" AndAlso login.IndexOf(":") >= 0 Then
+                    uid = login.Substring(0, login.IndexOf(":"))
+                    psw = login.Substring(login.IndexOf(":") + 1)
+                End If
+            End If
+            If psw <> "" AndAlso psw.IndexOf("==**//") <> 0 Then
+                psw = "==**//" & clsCriptDes3.CryptDesStrs(psw, True, "20050530")
+            End If
+
             Dim strWriteData As String = dtNow.ToString("yyyy/MM/dd HH:mm:ss") & ControlChars.Tab
-            strWriteData &= fcomp(0) & ControlChars.Tab & fcomp(1) & ControlChars.Tab & fcomp(2) _
+            strWriteData &= fcomp(0) & ControlChars.Tab & fpath & ControlChars.Tab & fcomp(2) _
                             & ControlChars.Tab & fcomp(3) & ControlChars.Tab & fcomp(4) & ControlChars.Tab & fcomp(5) _
                             & ControlChars.Tab & uid & ControlChars.Tab & psw & ControlChars.Tab & psv
 
@@ -142,7 +158,7 @@ Module modLog
                         strLines(UBound(strLines)) = sr.ReadLine
                     Loop
                 Catch ex As Exception
-                    Throw ex
+                    '読込めないログファイルは飛ばし、残りを並び替えて返す
                 Finally
                     If Not sr Is Nothing Then sr.Close()
 

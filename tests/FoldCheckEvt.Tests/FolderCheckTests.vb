@@ -57,7 +57,8 @@ Public Class FolderCheckTests
 
     Public Sub TestExtensionFilterAndSubfolders()
         Watch()
-        clsEnv.Fields.ChkFoldEXT(0) = "log"
+        ' The empty entry after the comma matches nothing.
+        clsEnv.Fields.ChkFoldEXT(0) = "log,"
         clsEnv.Fields.ChkFoldSFD(0) = False
         Tick()
         Put("x.log", "1")
@@ -103,12 +104,12 @@ Public Class FolderCheckTests
         Watch()
         clsEnv.Fields.ChkFoldCMD(0) = True
         clsEnv.Fields.ChkFoldCOO(0) = False
-        clsEnv.Fields.ChkFoldCLN(0) = sh & " %F% %N% %O% %D%"
+        clsEnv.Fields.ChkFoldCLN(0) = sh & " %F% %N% %O% %D% plain"
         Tick()
         Put("a.txt", "two")
         Tick()
         Dim tmp As String = Runner.AppPath & "Dat/" & clsEnv.Fields.ChkFoldDAT(0)
-        Assert.Equal({"[" & Dir & "a.txt][" & tmp & "/TmpN/a.txt][" & tmp & "/TmpO/a.txt][" & tmp & "/TmpT/a.txt.dff]"}, Ran(sh).Select(Function(l) l.Replace("\", "/")))
+        Assert.Equal({"[" & Dir & "a.txt][" & tmp & "/TmpN/a.txt][" & tmp & "/TmpO/a.txt][" & tmp & "/TmpT/a.txt.dff][plain]"}, Ran(sh).Select(Function(l) l.Replace("\", "/")))
         Assert.Equal("line1" & vbCrLf, File.ReadAllText(tmp & "/TmpO/a.txt"))
 
         ' Only Once: one run with the four list files; CmdExecWait holds the next run back.
@@ -118,7 +119,7 @@ Public Class FolderCheckTests
         Put("c.txt", "c")
         Tick()
         Dim args() As String = Ran(sh)(0).Trim("["c, "]"c).Split({"]["}, StringSplitOptions.None)
-        Assert.Equal(4, args.Length)
+        Assert.Equal(5, args.Length)
         Assert.Equal({Dir & "a.txt", Dir & "c.txt"}, File.ReadAllLines(args(0)))
         Assert.EndsWith("TmpN/c.txt", File.ReadAllLines(args(1))(1).Replace("\", "/"))
         clsEnv.Fields.CmdExecWait = 3600

@@ -1,4 +1,7 @@
-''' <summary>Jobs 7, 5 and 13 on FTP: pyftpdlib on 127.0.0.1 serves Root, with user "user" and password "pw".</summary>
+''' <summary>
+''' Jobs 7, 5 and 13 on FTP: pyftpdlib on 127.0.0.1 serves Root, with user "user" and password "pw",
+''' and user "nolist" (same password), who may enter folders but not list them.
+''' </summary>
 Public Class FtpTests
     Public Shared ReadOnly Root As String = Path.Combine(Path.GetTempPath(), "fce-ftp") & "/"
     Private Shared server As Process
@@ -14,7 +17,9 @@ Public Class FtpTests
         probe.Start()
         Port = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
         probe.Stop()
-        server = Process.Start(New ProcessStartInfo("/usr/bin/python3", "-m pyftpdlib -i 127.0.0.1 -p " & Port & " -w -d " & Root & " -u user -P pw") With {.UseShellExecute = False, .RedirectStandardError = True})
+        Dim script As String = "import sys;from pyftpdlib.authorizers import DummyAuthorizer as A;from pyftpdlib.handlers import FTPHandler as H;from pyftpdlib.servers import FTPServer as S;" &
+            "a=A();a.add_user('user','pw',sys.argv[2],perm='elradfmwMT');a.add_user('nolist','pw',sys.argv[2],perm='e');H.authorizer=a;S(('127.0.0.1',int(sys.argv[1])),H).serve_forever()"
+        server = Process.Start(New ProcessStartInfo("/usr/bin/python3", "-c """ & script & """ " & Port & " " & Root) With {.UseShellExecute = False, .RedirectStandardError = True})
         AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() server.Kill()
         For i As Integer = 0 To 50
             Try
@@ -56,7 +61,11 @@ Public Class FtpTests
         Dim newC As String = Stamp("dir/c.txt", 4)
         File.Delete(Root & "dir/sub/b.txt")
         check.Tick()
-        Assert.Equal({"UPD|" & url & "a.txt|" & oldA & "|" & newA & "|3|5", "ADD|" & url & "c.txt||" & newC & "||1", "DEL|" & url & "sub/b.txt|" & oldB & "||1|"}, FolderCheckTests.UpdLog())
+        ' The log keeps the path without its user and password, and the password only encrypted.
+        Dim logged As String = "ftp://127.0.0.1:" & Port & "/dir/"
+        Assert.Equal({"UPD|" & logged & "a.txt|" & oldA & "|" & newA & "|3|5", "ADD|" & logged & "c.txt||" & newC & "||1", "DEL|" & logged & "sub/b.txt|" & oldB & "||1|"}, FolderCheckTests.UpdLog())
+        Dim fields() As String = File.ReadAllLines(Runner.AppPath & "Log\FoldUpdLog" & Now.ToString("dd") & ".log")(0).Split(ControlChars.Tab)
+        Assert.Equal({"user", "pw"}, {fields(7), clsCriptDes3.CryptDesStrs(fields(8).Substring(6), False, "20050530")})
         Dim dat As String = Runner.AppPath & "Dat\" & clsEnv.Fields.ChkFoldDAT(0)
         Assert.Equal({"[" & dat.Replace("\", "/") & "/TmpN/a.txt]", "[" & dat.Replace("\", "/") & "/TmpN/c.txt]"}, FolderCheckTests.Ran(sh, 3).Select(Function(l) l.Replace("\", "/")).OrderBy(Function(l) l).Take(2))
         Assert.Equal("c", File.ReadAllText(dat & "\TmpN\c.txt"))
@@ -91,6 +100,36 @@ Public Class FtpTests
         check.Tick()
         Assert.Contains("FtpConnect Error(127.0.0.1)", File.ReadAllText(Runner.AppPath & "Log\TraceLog" & Now.ToString("dd") & ".log"))
         Assert.True(check.main.tmrMain.Enabled)
+    End Sub
+
+    Public Sub TestFailedListingIsNotReportedAsDeletion()
+        StartServer()
+        Dim check As New FolderCheckTests
+        check.Watch()
+        clsEnv.Fields.ChkFoldPTH(0) = "ftp://127.0.0.1:" & Port & "/dir/a.txt"
+        clsEnv.Fields.ChkFoldUID(0) = "user"
+        clsEnv.Fields.ChkFoldPSW(0) = "pw"
+        check.Tick()
+        clsEnv.Fields.ChkFoldUID(0) = "nolist"
+        check.Tick()
+        Assert.Empty(FolderCheckTests.UpdLog())
+        Assert.Contains("FtpDir Error", File.ReadAllText(Runner.AppPath & "Log\TraceLog" & Now.ToString("dd") & ".log"))
+    End Sub
+
+    Public Sub TestListingEncodesTheNameAndReadsLargeSizes()
+        StartServer()
+        Directory.CreateDirectory(Root & "big")
+        File.WriteAllText(Root & "big/" & Text.Encoding.ASCII.GetString(Text.Encoding.GetEncoding("ISO-2022-JP").GetBytes("テスト.txt")), "j")
+        Using large As New FileStream(Root & "big/large.bin", FileMode.Create)
+            large.SetLength(3000000000L)
+        End Using
+        Dim ftp As New clsFtp
+        ftp.FtpConnect("127.0.0.1:" & Port, "user", "pw", "", True, "JIS")
+        ftp.FtpCd("/big")
+        Assert.Equal("テスト.txt", ftp.FtpDir("テスト.txt").Single().Split(ControlChars.Tab)(0))
+        Assert.Equal("3000000000", ftp.FtpDir("large.bin").Single().Split(ControlChars.Tab)(2))
+        ftp.FtpDisconnect()
+        Directory.Delete(Root & "big", True)
     End Sub
 
     Public Sub TestSettingFolderListsFtpPath()

@@ -61,6 +61,11 @@ Public Class MailTests
         Assert.Equal({"PASS ok", "STAT"}, pop.Events.Take(2))
         Assert.Empty(Smtp.Events)
         Assert.Single(Smtp.Messages)
+        ' A failed send is tried three times, each after a POP login with the same password.
+        Dim logins As Integer = pop.Events.Count
+        clsEnv.Fields.MailSmtpPrt = "1"
+        popCheck.Tick()
+        Assert.Equal({"PASS ok", "STAT", "PASS ok", "STAT", "PASS ok", "STAT"}, pop.Events.Skip(logins))
     End Sub
 
     Public Sub TestMissingMailSettingIsLogged()

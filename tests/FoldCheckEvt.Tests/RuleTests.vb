@@ -12,6 +12,7 @@ Public Class RuleTests
         Assert.Empty(Compare(1, a, sameTimeBigger))
         Assert.Empty(Compare(2, a, newerSameSize))
         Assert.Equal({"UPD"}, Compare(2, a, sameTimeBigger))
+        Assert.Equal({"UPD"}, Compare(2, "/w/a.txt" & vbTab & vbTab & "3000000000", "/w/a.txt" & vbTab & vbTab & "3000000001"))
         Assert.Equal({"DEL", "ADD"}, Compare(3, a, "/w/b.txt" & vbTab & "2024/01/01 10:00:00" & vbTab & "5"))
     End Sub
 
