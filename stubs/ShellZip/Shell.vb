@@ -22,10 +22,10 @@ Public Class ShellFolder
         folderPath = path
     End Sub
 
-    ''' <summary>The item of that name in this folder; Nothing when there is none or the name is empty.</summary>
+    ''' <summary>The item of that name in this folder; Nothing when there is none.</summary>
     Public Function ParseName(ByVal name As String) As ShellItem
         Dim itemPath As String = System.IO.Path.Combine(folderPath, name)
-        If name <> "" AndAlso (System.IO.File.Exists(itemPath) OrElse System.IO.Directory.Exists(itemPath)) Then
+        If System.IO.File.Exists(itemPath) OrElse System.IO.Directory.Exists(itemPath) Then
             Return New ShellItem(itemPath)
         End If
         Return Nothing

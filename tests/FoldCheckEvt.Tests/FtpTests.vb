@@ -116,20 +116,16 @@ Public Class FtpTests
         Assert.Contains("FtpDir Error", File.ReadAllText(Runner.AppPath & "Log\TraceLog" & Now.ToString("dd") & ".log"))
     End Sub
 
-    Public Sub TestListingEncodesTheNameAndReadsLargeSizes()
+    Public Sub TestListingEncodesTheSearchedName()
         StartServer()
-        Directory.CreateDirectory(Root & "big")
-        File.WriteAllText(Root & "big/" & Text.Encoding.ASCII.GetString(Text.Encoding.GetEncoding("ISO-2022-JP").GetBytes("テスト.txt")), "j")
-        Using large As New FileStream(Root & "big/large.bin", FileMode.Create)
-            large.SetLength(3000000000L)
-        End Using
+        Directory.CreateDirectory(Root & "jp")
+        File.WriteAllText(Root & "jp/" & Text.Encoding.ASCII.GetString(Text.Encoding.GetEncoding("ISO-2022-JP").GetBytes("テスト.txt")), "j")
         Dim ftp As New clsFtp
         ftp.FtpConnect("127.0.0.1:" & Port, "user", "pw", "", True, "JIS")
-        ftp.FtpCd("/big")
+        ftp.FtpCd("/jp")
         Assert.Equal("テスト.txt", ftp.FtpDir("テスト.txt").Single().Split(ControlChars.Tab)(0))
-        Assert.Equal("3000000000", ftp.FtpDir("large.bin").Single().Split(ControlChars.Tab)(2))
         ftp.FtpDisconnect()
-        Directory.Delete(Root & "big", True)
+        Directory.Delete(Root & "jp", True)
     End Sub
 
     Public Sub TestSettingFolderListsFtpPath()

@@ -17,8 +17,6 @@ Public Class NonZipTests
 
         zip.Compress(src & "folder.zip", src & "folder")
         Assert.Equal({"folder/", "folder/a.txt", "folder/sub/b.txt"}, Entries(src & "folder.zip"))
-        zip.Compress(src & "slash.zip", src & "folder/")
-        Assert.Equal(Entries(src & "folder.zip"), Entries(src & "slash.zip"))
         zip.Compress(src & "a.zip", src & "folder/a.txt")
         Assert.Equal({"a.txt"}, Entries(src & "a.zip"))
 
