@@ -112,7 +112,6 @@ Public Class frmMain
                 Call IO.Directory.CreateDirectory(DatPath)
             End If
 
-            TmpPath = clsMain.AppPath & "Tmp"
             If (IO.Directory.Exists(TmpPath) = False) Then
                 IO.Directory.CreateDirectory(TmpPath)
             End If

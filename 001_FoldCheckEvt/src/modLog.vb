@@ -76,12 +76,16 @@ Module modLog
             ' and the password is logged encrypted as the settings keep it ("==**//" + cipher).
             Dim fpath As String = fcomp(1)
             Dim i As Integer = fpath.IndexOf("/", ("ftp://").Length)
-            If fpath.IndexOf("ftp://") = 0 AndAlso i > 0 AndAlso fpath.LastIndexOf("@", i) >= 0 Then
-                Dim login As String = fpath.Substring(("ftp://").Length, fpath.LastIndexOf("@", i) - ("ftp://").Length)
-                fpath = "ftp://" & fpath.Substring(fpath.LastIndexOf("@", i) + 1)
-                If uid = "" AndAlso login.IndexOf(":") >= 0 Then
-                    uid = login.Substring(0, login.IndexOf(":"))
-                    psw = login.Substring(login.IndexOf(":") + 1)
+            If fpath.IndexOf("ftp://") = 0 AndAlso i > 0 Then
+                i = fpath.LastIndexOf("@", i)
+                If i >= 0 Then
+                    Dim drv0 As String = fpath.Substring(("ftp://").Length, i - ("ftp://").Length)
+                    fpath = "ftp://" & fpath.Substring(i + 1)
+                    i = drv0.IndexOf(":")
+                    If i >= 0 AndAlso uid = "" Then
+                        uid = drv0.Substring(0, i)
+                        psw = drv0.Substring(i + 1)
+                    End If
                 End If
             End If
             If psw <> "" AndAlso psw.IndexOf("==**//") <> 0 Then
