@@ -1,4 +1,4 @@
-''' <summary>Jobs 6, 8, 9, 11, 12: the local folder check, as tmrMain_Tick runs it under the trial licence.</summary>
+''' <summary>The local folder check, as tmrMain_Tick runs it under the trial licence.</summary>
 Public Class FolderCheckTests
     Public Shared ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "fce-watch") & "/"
     Private Shared stamp As Date = New Date(2024, 1, 1, 10, 0, 0)

@@ -1,6 +1,7 @@
 ''' <summary>
-''' Jobs 7, 5 and 13 on FTP: pyftpdlib on 127.0.0.1 serves Root, with user "user" and password "pw",
-''' and user "nolist" (same password), who may enter folders but not list them.
+''' The folder check, Setting Folder and the history window on FTP: pyftpdlib on 127.0.0.1 serves
+''' Root, with user "user" and password "pw", and user "nolist" (same password), who may enter
+''' folders but not list them.
 ''' </summary>
 Public Class FtpTests
     Public Shared ReadOnly Root As String = Path.Combine(Path.GetTempPath(), "fce-ftp") & "/"

@@ -1,4 +1,4 @@
-''' <summary>Jobs 13 and 14: the update history window, and opening files and folders through the stand-ins.</summary>
+''' <summary>The update history window, and opening files and folders through the stand-ins.</summary>
 Public Class HistoryTests
     Public Shared ReadOnly Repo As String = Path.GetFullPath(Runner.AppPath & "../../../../../")
     Public Shared ReadOnly Opened As String = Path.Combine(Path.GetTempPath(), "fce-opened.txt")

@@ -3,7 +3,7 @@ Public Class LicenseTests
         File.WriteAllText(Runner.AppPath & "License.dat", line & vbCrLf)
     End Sub
 
-    ''' <summary>Job 2: the evaluation key starts the trial and is stored encrypted.</summary>
+    ''' <summary>The evaluation key starts the trial and is stored encrypted.</summary>
     Public Sub TestEvaluationKeyStartsTrial()
         WriteLicense(clsLicense.DefLicensekey)
         Assert.True(clsLicense.LicCheck())
@@ -26,7 +26,7 @@ Public Class LicenseTests
         Assert.False(clsLicense.LicCheck())
     End Sub
 
-    ''' <summary>Job 2: License Key from the tray menu; a wrong key or an empty entry leaves the check off.</summary>
+    ''' <summary>License Key from the tray menu; a wrong key or an empty entry leaves the check off.</summary>
     Public Sub TestLicenseWindowFromMenu()
         Dim main As frmMain = Global.FoldCheckEvt.My.MyProject.Forms.frmMain
         main.Show()

@@ -1,5 +1,5 @@
 Public Class MailSettingTests
-    ''' <summary>Job 4: Setting Mail checks the fields, stores the password encrypted and shows it back.</summary>
+    ''' <summary>Setting Mail checks the fields, stores the password encrypted and shows it back.</summary>
     Public Sub TestMailSettingsSaveEncryptedPassword()
         Dim main As frmMain = Global.FoldCheckEvt.My.MyProject.Forms.frmMain
         main.Show()

@@ -1,4 +1,4 @@
-''' <summary>Jobs 10 and 12: mail through tmrMain_Tick, sent by NonMailClass to the loopback servers.</summary>
+''' <summary>Mail through tmrMain_Tick, sent by NonMailClass to the loopback servers.</summary>
 Public Class MailTests
     Public Shared Function Mailing(ByVal auth As String, Optional ByVal adu As String = "ADD,UPD,DEL") As FolderCheckTests
         Smtp = New MailServer(False)

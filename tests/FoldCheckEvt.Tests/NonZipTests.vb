@@ -1,4 +1,4 @@
-''' <summary>Job 16: NonZip.exe, run as clsZip runs it from the program folder.</summary>
+''' <summary>NonZip.exe, run as clsZip runs it from the program folder.</summary>
 Public Class NonZipTests
     Private Shared Function Entries(ByVal zip As String) As String()
         Using archive As IO.Compression.ZipArchive = IO.Compression.ZipFile.OpenRead(zip)

@@ -1,4 +1,4 @@
-''' <summary>Job 5: Setting Folder adds, updates and deletes watched entries.</summary>
+''' <summary>Setting Folder adds, updates and deletes watched entries.</summary>
 Public Class SettingFolderTests
     Public Sub TestAddUpdateDeleteEntries()
         Dim dir As String = FolderCheckTests.Dir

@@ -1,5 +1,5 @@
 Public Class StartTests
-    ''' <summary>Job 1 and 15: the start as clsMain.Main runs frmMain, then Check Stop / Start.</summary>
+    ''' <summary>The start as clsMain.Main runs frmMain, then Check Stop / Start.</summary>
     Public Sub TestStartLoadsAndCheckStopStart()
         Runner.Entries(2)
         clsEnv.Fields.ChkFoldPTH = {"/tmp/a/", "ftp://host/b/"}
@@ -29,7 +29,7 @@ Public Class StartTests
         Assert.Contains("<string>C:\Sample\</string>", xml)
     End Sub
 
-    ''' <summary>Job 3: Setting Common refuses an empty or zero timer, saves a new one and restarts tmrMain.</summary>
+    ''' <summary>Setting Common refuses an empty or zero timer, saves a new one and restarts tmrMain.</summary>
     Public Sub TestSettingCommonValidatesAndRestartsTimer()
         Dim main As frmMain = Global.FoldCheckEvt.My.MyProject.Forms.frmMain
         main.Show()
