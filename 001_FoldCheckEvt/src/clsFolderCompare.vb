@@ -120,18 +120,18 @@ Public Class clsFolderCompare
                     ' columns.
                     lp1flvw = flist2vw(0)
                     Dim strvw As String = lp1flvw & vbTab & vbTab & lp2dtvw & vbTab & vbTab & lp2szvw
-                    flist3(flist3.Length - 1) = "ADD" & vbTab & strvw
+                    flist3(flist3.Length - 1) = clsEnv.ADU_ADD & vbTab & strvw
                     lp2count += 1
                 ElseIf compareResult = 2 Then
                     ReDim Preserve flist3(flist3.Length)
                     ' The trailing tab keeps DEL rows at the same six fields as the others.
                     Dim strvw As String = lp1flvw & vbTab & lp1dtvw & vbTab & vbTab & lp1szvw & vbTab
-                    flist3(flist3.Length - 1) = "DEL" & vbTab & strvw
+                    flist3(flist3.Length - 1) = clsEnv.ADU_DEL & vbTab & strvw
                     lp1count += 1
                 ElseIf compareResult = 3 Then
                     ReDim Preserve flist3(flist3.Length)
                     Dim strvw As String = lp1flvw & vbTab & lp1dtvw & vbTab & lp2dtvw & vbTab & lp1szvw & vbTab & lp2szvw
-                    flist3(flist3.Length - 1) = "UPD" & vbTab & strvw
+                    flist3(flist3.Length - 1) = clsEnv.ADU_UPD & vbTab & strvw
                     lp1count += 1
                     lp2count += 1
                 End If

@@ -269,7 +269,7 @@ Partial Public Class clsFtpFolderList
 
             Dim fcon As Boolean = False
 
-            If strcp(0) = "UPD" Then
+            If strcp(0) = clsEnv.ADU_UPD Then
                 For i2 As Integer = 1 To 10
                     If strcp(2) > strcp(3) Then
                         Thread.Sleep(500)
@@ -335,7 +335,7 @@ Partial Public Class clsFtpFolderList
                 File.Delete(difC)
             End If
 
-            If (oldF Or difF) AndAlso fcode <> "ADD" AndAlso File.Exists(fbfil) Then
+            If (oldF Or difF) AndAlso fcode <> clsEnv.ADU_ADD AndAlso File.Exists(fbfil) Then
                 Dim dir2 As String = Path.GetDirectoryName(oldC)
                 If Directory.Exists(dir2) = False Then
                     Directory.CreateDirectory(dir2)
@@ -343,7 +343,7 @@ Partial Public Class clsFtpFolderList
                 File.Copy(fbfil, oldC, True)
             End If
 
-            If (newF Or zipF Or difF) AndAlso fcode <> "DEL" Then
+            If (newF Or zipF Or difF) AndAlso fcode <> clsEnv.ADU_DEL Then
                 If fcon = False Then
                     Dim pwd As String = ""
                     Try
@@ -455,7 +455,7 @@ Partial Public Class clsFtpFolderList
                     Continue For
                 End If
 
-                If str2(0) = "DEL" Then
+                If str2(0) = clsEnv.ADU_DEL Then
                     Try
                         If clsEnv.Fields.SyncDelete AndAlso (str2(1) <> rtp) Then
                             If fod1.Substring(fod1.Length - 1) = "\" Or fod1.Substring(fod1.Length - 1) = "/" Then
@@ -475,7 +475,7 @@ Partial Public Class clsFtpFolderList
                     Continue For
                 End If
 
-                If str2(0) = "ADD" Or str2(0) = "UPD" Then
+                If str2(0) = clsEnv.ADU_ADD Or str2(0) = clsEnv.ADU_UPD Then
 
                     If fod1.Substring(fod1.Length - 1) = "\" Or fod1.Substring(fod1.Length - 1) = "/" Then
                         If Not Directory.Exists(fod1) Then

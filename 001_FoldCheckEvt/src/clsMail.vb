@@ -16,8 +16,8 @@ Public Class clsMail
                 mailToOp = clsEnv.Fields.MailTo
             End If
             If clsEnv.Fields.MailAuth = "" Or _
-               (clsEnv.Fields.MailAuth = "POP before SMTP" And clsEnv.Fields.MailPopSvr = "") Or _
-               (clsEnv.Fields.MailAuth = "POP before SMTP" And clsEnv.Fields.MailPopPrt = "") Or _
+               (clsEnv.Fields.MailAuth = clsEnv.POPbeforeSMTP And clsEnv.Fields.MailPopSvr = "") Or _
+               (clsEnv.Fields.MailAuth = clsEnv.POPbeforeSMTP And clsEnv.Fields.MailPopPrt = "") Or _
                clsEnv.Fields.MailSmtpSvr = "" Or _
                clsEnv.Fields.MailSmtpPrt = "" Or _
                clsEnv.Fields.MailUser = "" Or _
@@ -42,8 +42,8 @@ Public Class clsMail
                 Exit Sub
             End If
             Dim SmtpPass As String = clsEnv.Fields.MailPass
-            If SmtpPass.IndexOf("==**//") = 0 And SmtpPass.Length >= "==**//".Length Then
-                SmtpPass = SmtpPass.Substring("==**//".Length)
+            If SmtpPass.IndexOf(clsEnv.PSW_HEADER) = 0 And SmtpPass.Length >= clsEnv.PSW_HEADER.Length Then
+                SmtpPass = SmtpPass.Substring(clsEnv.PSW_HEADER.Length)
                 SmtpPass = clsCriptDes3.CryptDesStrs(SmtpPass, False, "20050530")
             End If
             Dim cnt As Integer = 0
@@ -54,7 +54,7 @@ Public Class clsMail
                 Dim user As String
                 Dim pass As String
                 Dim auth As String
-                If clsEnv.Fields.MailAuth = "POP before SMTP" Then
+                If clsEnv.Fields.MailAuth = clsEnv.POPbeforeSMTP Then
                     val = NonMail.PopRecv(clsEnv.Fields.MailPopSvr, _
                                           clsEnv.Fields.MailPopPrt, _
                                           clsEnv.Fields.MailUser, _
@@ -79,13 +79,13 @@ Public Class clsMail
                 sendfile = sendfile.Replace(vbTab, vbCrLf)
                 auth = ""
                 Select Case clsEnv.Fields.MailAuth
-                    Case "SMTP AUTH LOGIN"
+                    Case clsEnv.SMTPauthLOGIN
                         auth = "LOGIN"
-                    Case "SMTP AUTH CRAM-MD5"
+                    Case clsEnv.SMTPauthCRAM5
                         auth = "CRAM-MD5"
-                    Case "SMTP AUTH PLAIN"
+                    Case clsEnv.SMTPauthPLAIN
                         auth = "PLAIN"
-                    Case "POP before SMTP"
+                    Case clsEnv.POPbeforeSMTP
                 End Select
                 user = clsEnv.Fields.MailUser
                 pass = SmtpPass
@@ -107,7 +107,7 @@ Public Class clsMail
                                        "AUTO")
 
                 If rtn = "" Then
-                    If clsEnv.Fields.MailAuth = "POP before SMTP" Then
+                    If clsEnv.Fields.MailAuth = clsEnv.POPbeforeSMTP Then
                         WriteTraceLog(classNm & "." & funcNm & "-OK SmtpServer:" & rtn)
                     Else
                         WriteTraceLog(classNm & "." & funcNm & "-OK SmtpServer:" & rtn & "----")
@@ -121,7 +121,7 @@ Public Class clsMail
                     WriteTraceLog(classNm & "." & funcNm & "-OK MailBody=" & mailBodyT)
                     WriteTraceLog(classNm & "." & funcNm & "-OK SendFile=" & sendfile)
                 Else
-                    If clsEnv.Fields.MailAuth = "POP before SMTP" Then
+                    If clsEnv.Fields.MailAuth = clsEnv.POPbeforeSMTP Then
                         WriteTraceLog(classNm & "." & funcNm & "-NG SmtpServer:" & rtn)
                     Else
                         WriteTraceLog(classNm & "." & funcNm & "-NG SmtpServer:" & rtn & "----")

@@ -223,14 +223,14 @@ Partial Public Class clsWinFolderList
             If IO.File.Exists(difC) Then IO.File.Delete(difC)
 
             'OLDファイルの作成
-            If (oldF Or difF) AndAlso vups <> "ADD" AndAlso IO.File.Exists(wp) Then
+            If (oldF Or difF) AndAlso vups <> clsEnv.ADU_ADD AndAlso IO.File.Exists(wp) Then
                 fdir = IO.Path.GetDirectoryName(oldC)
                 If Not IO.Directory.Exists(fdir) Then IO.Directory.CreateDirectory(fdir)
                 IO.File.Copy(wp, oldC, True)
             End If
 
             'NEWファイルの作成
-            If (newF Or zipF Or difF) AndAlso vups <> "DEL" AndAlso IO.File.Exists(epath) Then
+            If (newF Or zipF Or difF) AndAlso vups <> clsEnv.ADU_DEL AndAlso IO.File.Exists(epath) Then
                 fdir = IO.Path.GetDirectoryName(newC)
                 If Not IO.Directory.Exists(fdir) Then IO.Directory.CreateDirectory(fdir)
                 IO.File.Copy(epath, newC, True)
@@ -297,7 +297,7 @@ Partial Public Class clsWinFolderList
             For a = 0 To fcomp.Length - 1
                 fl = Split(fcomp(a), vbTab)
                 ipath = obp + "\" + fl(1).Substring(rtp.Length)
-                If fl(0) = "DEL" Then
+                If fl(0) = clsEnv.ADU_DEL Then
                     'ある時だけファイルを削除する
                     Try
                         ' The mirror is pruned only when SyncDelete is on and never for rtp
@@ -312,7 +312,7 @@ Partial Public Class clsWinFolderList
                         End If
                     Catch ex As Exception
                     End Try
-                ElseIf fl(0) = "ADD" Or fl(0) = "UPD" Then
+                ElseIf fl(0) = clsEnv.ADU_ADD Or fl(0) = clsEnv.ADU_UPD Then
                     If ipath.Substring(ipath.Length - 1) = "\" Or ipath.Substring(ipath.Length - 1) = "/" Then
                         If IO.Directory.Exists(ipath) = False Then IO.Directory.CreateDirectory(ipath)
                     Else

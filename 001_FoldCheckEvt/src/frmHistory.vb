@@ -238,8 +238,8 @@ Public Class frmHistory
                             If filename.IndexOf("ftp://") = 0 Then
                                 Dim user As String = CType(dgvList.Rows.Item(cells.Item(ii).RowIndex).Cells.Item(7).Value, String)
                                 Dim pwd As String = CType(dgvList.Rows.Item(cells.Item(ii).RowIndex).Cells.Item(8).Value, String)
-                                If pwd.IndexOf("==**//") = 0 AndAlso pwd.Length >= ("==**//").Length Then
-                                    pwd = pwd.Substring(("==**//").Length)
+                                If pwd.IndexOf(clsEnv.PSW_HEADER) = 0 AndAlso pwd.Length >= clsEnv.PSW_HEADER.Length Then
+                                    pwd = pwd.Substring(clsEnv.PSW_HEADER.Length)
                                     pwd = clsCriptDes3.CryptDesStrs(pwd, False, "20050530")
                                 End If
 
@@ -370,8 +370,8 @@ Public Class frmHistory
                             If filename.IndexOf("ftp://") = 0 Then
                                 Dim user As String = CType(dgvList.Rows.Item(cells.Item(ii).RowIndex).Cells.Item(7).Value, String)
                                 Dim pwd As String = CType(dgvList.Rows.Item(cells.Item(ii).RowIndex).Cells.Item(8).Value, String)
-                                If pwd.IndexOf("==**//") = 0 AndAlso pwd.Length >= ("==**//").Length Then
-                                    pwd = pwd.Substring(("==**//").Length)
+                                If pwd.IndexOf(clsEnv.PSW_HEADER) = 0 AndAlso pwd.Length >= clsEnv.PSW_HEADER.Length Then
+                                    pwd = pwd.Substring(clsEnv.PSW_HEADER.Length)
                                     pwd = clsCriptDes3.CryptDesStrs(pwd, False, "20050530")
                                 End If
 
@@ -654,9 +654,9 @@ Public Class frmHistory
                     dgvList.Rows(ii).Cells("clmPsv").Value = cols(9)
                     ' ADD rows are marked pink and DEL rows grey. Any other mode keeps the default
                     ' colour.
-                    If cols(1) = "ADD" Then
+                    If cols(1) = clsEnv.ADU_ADD Then
                         dgvList.Rows(ii).Cells("clmMode").Style.BackColor = Color.LightPink
-                    ElseIf cols(1) = "DEL" Then
+                    ElseIf cols(1) = clsEnv.ADU_DEL Then
                         dgvList.Rows(ii).Cells("clmMode").Style.BackColor = Color.LightGray
                     End If
 

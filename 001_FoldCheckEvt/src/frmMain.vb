@@ -225,8 +225,8 @@ Public Class frmMain
                     Dim UID As String = clsEnv.Fields.ChkFoldUID(fidx)
                     Dim PSW As String = clsEnv.Fields.ChkFoldPSW(fidx)
 
-                    If PSW.IndexOf("==**//") = 0 AndAlso PSW.Length >= "==**//".Length Then
-                        PSW = PSW.Substring("==**//".Length)
+                    If PSW.IndexOf(clsEnv.PSW_HEADER) = 0 AndAlso PSW.Length >= clsEnv.PSW_HEADER.Length Then
+                        PSW = PSW.Substring(clsEnv.PSW_HEADER.Length)
                         'パスワード復号
                         PSW = clsCriptDes3.CryptDesStrs(PSW, False, "20050530")
                     End If
@@ -625,8 +625,8 @@ Public Class frmMain
                             End If
                             Dim UID As String = clsEnv.Fields.ChkFoldUID(idx)
                             Dim PSW As String = clsEnv.Fields.ChkFoldPSW(idx)
-                            If PSW.IndexOf("==**//") = 0 AndAlso PSW.Length >= "==**//".Length Then
-                                PSW = PSW.Substring("==**//".Length)
+                            If PSW.IndexOf(clsEnv.PSW_HEADER) = 0 AndAlso PSW.Length >= clsEnv.PSW_HEADER.Length Then
+                                PSW = PSW.Substring(clsEnv.PSW_HEADER.Length)
                                 'パスワード復号
                                 PSW = clsCriptDes3.CryptDesStrs(PSW, False, "20050530")
                             End If
@@ -655,9 +655,9 @@ Public Class frmMain
                             End If
                             ' バックアップする、差分メール送信する、またはコマンドに%O%, %D%が指定されている
                             Dim Bool_Cmn As Boolean = clsEnv.Fields.ChkFoldSYN(idx) Or _
-                                                      (clsEnv.Fields.ChkFoldMAL(idx) AndAlso clsEnv.Fields.ChkFoldMTP(idx).IndexOf("DIF") >= 0) Or _
-                                                      (clsEnv.Fields.ChkFoldCMD(idx) AndAlso clsEnv.Fields.ChkFoldCLN(idx).IndexOf("%O%") >= 0) Or _
-                                                      (clsEnv.Fields.ChkFoldCMD(idx) AndAlso clsEnv.Fields.ChkFoldCLN(idx).IndexOf("%D%") >= 0)
+                                                      (clsEnv.Fields.ChkFoldMAL(idx) AndAlso clsEnv.Fields.ChkFoldMTP(idx).IndexOf(clsEnv.MTP_DIF) >= 0) Or _
+                                                      (clsEnv.Fields.ChkFoldCMD(idx) AndAlso clsEnv.Fields.ChkFoldCLN(idx).IndexOf(clsEnv.CLN_ODO) >= 0) Or _
+                                                      (clsEnv.Fields.ChkFoldCMD(idx) AndAlso clsEnv.Fields.ChkFoldCLN(idx).IndexOf(clsEnv.CLN_DIF) >= 0)
                             ' 一時ファイル生成時
                             Dim fc As New clsFolderCompare
                             Dim diffFolders As String() = {}
@@ -671,13 +671,13 @@ Public Class frmMain
                                     Dim Dat As String = clsEnv.Fields.ChkFoldDAT(idx)
                                     Dim KWD As String = clsEnv.Fields.ChkFoldKWD(idx)
 
-                                    Dim Bool_CmO As Boolean = clsEnv.Fields.ChkFoldCMD(idx) AndAlso clsEnv.Fields.ChkFoldCLN(idx).IndexOf("%O%") >= 0
-                                    Dim Bool_NwN As Boolean = (clsEnv.Fields.ChkFoldMAL(idx) AndAlso clsEnv.Fields.ChkFoldMTP(idx).IndexOf("TXT") >= 0) Or _
-                                                              (clsEnv.Fields.ChkFoldMAL(idx) AndAlso clsEnv.Fields.ChkFoldMTP(idx).IndexOf("NWO") >= 0) Or _
-                                                              (clsEnv.Fields.ChkFoldCMD(idx) AndAlso clsEnv.Fields.ChkFoldCLN(idx).IndexOf("%N%") >= 0)
-                                    Dim Bool_NwZ As Boolean = clsEnv.Fields.ChkFoldMAL(idx) AndAlso clsEnv.Fields.ChkFoldMTP(idx).IndexOf("NWZ") >= 0
-                                    Dim Bool_Dif As Boolean = (clsEnv.Fields.ChkFoldMAL(idx) AndAlso clsEnv.Fields.ChkFoldMTP(idx).IndexOf("DIF") >= 0) Or
-                                                              (clsEnv.Fields.ChkFoldCMD(idx) AndAlso clsEnv.Fields.ChkFoldCLN(idx).IndexOf("%D%") >= 0) Or
+                                    Dim Bool_CmO As Boolean = clsEnv.Fields.ChkFoldCMD(idx) AndAlso clsEnv.Fields.ChkFoldCLN(idx).IndexOf(clsEnv.CLN_ODO) >= 0
+                                    Dim Bool_NwN As Boolean = (clsEnv.Fields.ChkFoldMAL(idx) AndAlso clsEnv.Fields.ChkFoldMTP(idx).IndexOf(clsEnv.MTP_TXT) >= 0) Or _
+                                                              (clsEnv.Fields.ChkFoldMAL(idx) AndAlso clsEnv.Fields.ChkFoldMTP(idx).IndexOf(clsEnv.MTP_NWO) >= 0) Or _
+                                                              (clsEnv.Fields.ChkFoldCMD(idx) AndAlso clsEnv.Fields.ChkFoldCLN(idx).IndexOf(clsEnv.CLN_NWO) >= 0)
+                                    Dim Bool_NwZ As Boolean = clsEnv.Fields.ChkFoldMAL(idx) AndAlso clsEnv.Fields.ChkFoldMTP(idx).IndexOf(clsEnv.MTP_NWZ) >= 0
+                                    Dim Bool_Dif As Boolean = (clsEnv.Fields.ChkFoldMAL(idx) AndAlso clsEnv.Fields.ChkFoldMTP(idx).IndexOf(clsEnv.MTP_DIF) >= 0) Or
+                                                              (clsEnv.Fields.ChkFoldCMD(idx) AndAlso clsEnv.Fields.ChkFoldCLN(idx).IndexOf(clsEnv.CLN_DIF) >= 0) Or
                                                               clsEnv.Fields.ChkFoldKWD(idx) <> ""
 
                                     Dim modifiFolders() As String = {}
@@ -812,17 +812,17 @@ Public Class frmMain
                                             Dim exec As String = ""
                                             If clsEnv.Fields.ChkFoldCOO(idx) = False Then
                                                 exec = clsEnv.Fields.ChkFoldCLN(idx)
-                                                If exec.IndexOf("%F%") >= 0 Then
-                                                    exec = exec.Replace("%F%", """" & fields(1).Replace("""", "") & """")
+                                                If exec.IndexOf(clsEnv.CLN_PTH) >= 0 Then
+                                                    exec = exec.Replace(clsEnv.CLN_PTH, """" & fields(1).Replace("""", "") & """")
                                                 End If
-                                                If exec.IndexOf("%N%") >= 0 Then
-                                                    exec = exec.Replace("%N%", """" & pthN & """")
+                                                If exec.IndexOf(clsEnv.CLN_NWO) >= 0 Then
+                                                    exec = exec.Replace(clsEnv.CLN_NWO, """" & pthN & """")
                                                 End If
-                                                If exec.IndexOf("%O%") >= 0 Then
-                                                    exec = exec.Replace("%O%", """" & pthO & """")
+                                                If exec.IndexOf(clsEnv.CLN_ODO) >= 0 Then
+                                                    exec = exec.Replace(clsEnv.CLN_ODO, """" & pthO & """")
                                                 End If
-                                                If exec.IndexOf("%D%") >= 0 Then
-                                                    exec = exec.Replace("%D%", """" & pthD & """")
+                                                If exec.IndexOf(clsEnv.CLN_DIF) >= 0 Then
+                                                    exec = exec.Replace(clsEnv.CLN_DIF, """" & pthD & """")
                                                 End If
                                             Else
                                                 ArrFpth(0)(idx1) = fields(1)
@@ -832,21 +832,21 @@ Public Class frmMain
                                                 If idx1 = modifiFolders.Length - 1 Then
                                                     exec = clsEnv.Fields.ChkFoldCLN(idx)
                                                     Dim tmpFNm As String() = {"OrgPaths.txt", "NewPaths.txt", "OldPaths.txt", "DifPaths.txt"}
-                                                    If exec.IndexOf("%F%") >= 0 Then
+                                                    If exec.IndexOf(clsEnv.CLN_PTH) >= 0 Then
                                                         Call WriteUdpList(clsEnv.Fields.ChkFoldDAT(idx), tmpFNm(0), ArrFpth(0))
-                                                        exec = exec.Replace("%F%", """" & tmpFNm(0) & """")
+                                                        exec = exec.Replace(clsEnv.CLN_PTH, """" & tmpFNm(0) & """")
                                                     End If
-                                                    If exec.IndexOf("%N%") >= 0 Then
+                                                    If exec.IndexOf(clsEnv.CLN_NWO) >= 0 Then
                                                         Call WriteUdpList(clsEnv.Fields.ChkFoldDAT(idx), tmpFNm(1), ArrFpth(1))
-                                                        exec = exec.Replace("%N%", """" & tmpFNm(1) & """")
+                                                        exec = exec.Replace(clsEnv.CLN_NWO, """" & tmpFNm(1) & """")
                                                     End If
-                                                    If exec.IndexOf("%O%") >= 0 Then
+                                                    If exec.IndexOf(clsEnv.CLN_ODO) >= 0 Then
                                                         Call WriteUdpList(clsEnv.Fields.ChkFoldDAT(idx), tmpFNm(2), ArrFpth(2))
-                                                        exec = exec.Replace("%O%", """" & tmpFNm(2) & """")
+                                                        exec = exec.Replace(clsEnv.CLN_ODO, """" & tmpFNm(2) & """")
                                                     End If
-                                                    If exec.IndexOf("%D%") >= 0 Then
+                                                    If exec.IndexOf(clsEnv.CLN_DIF) >= 0 Then
                                                         Call WriteUdpList(clsEnv.Fields.ChkFoldDAT(idx), tmpFNm(3), ArrFpth(3))
-                                                        exec = exec.Replace("%D%", """" & tmpFNm(3) & """")
+                                                        exec = exec.Replace(clsEnv.CLN_DIF, """" & tmpFNm(3) & """")
                                                     End If
                                                 End If
                                             End If
@@ -877,8 +877,8 @@ Public Class frmMain
                                             If Body = "" AndAlso clsEnv.Fields.MailBody <> "" Then
                                                 Body = clsEnv.Fields.MailBody & vbCrLf
                                             End If
-                                            If clsEnv.Fields.ChkFoldMTP(idx).IndexOf("PTH") >= 0 Then
-                                                If fields(0) = "DEL" Then
+                                            If clsEnv.Fields.ChkFoldMTP(idx).IndexOf(clsEnv.MTP_PTH) >= 0 Then
+                                                If fields(0) = clsEnv.ADU_DEL Then
                                                     Hdr3 &= "(" & fields(0) & ")" & fields(1) & "," & fields(2) & "," & fields(4) & vbCrLf
                                                 Else
                                                     Hdr3 &= "(" & fields(0) & ")" & fields(1) & "," & fields(3) & "," & fields(5) & vbCrLf
@@ -888,7 +888,7 @@ Public Class frmMain
                                             If clsEnv.Fields.MailBody <> "" Or Hdr3 <> "" Then
                                                 notFirst = True
                                             End If
-                                            If IO.File.Exists(pthN) = True AndAlso clsEnv.Fields.ChkFoldMTP(idx).IndexOf("TXT") >= 0 Then
+                                            If IO.File.Exists(pthN) = True AndAlso clsEnv.Fields.ChkFoldMTP(idx).IndexOf(clsEnv.MTP_TXT) >= 0 Then
                                                 If notFirst = True Then
                                                     Hdr3 &= "--FILE--" & vbCrLf
                                                 End If
@@ -904,7 +904,7 @@ Public Class frmMain
 
                                             If IO.File.Exists(pthN) = True Or IO.File.Exists(pthO) = True Then
                                                 Dim pthTmp As String = TmpPath & "\DiffTemp.txt"
-                                                If clsEnv.Fields.ChkFoldMTP(idx).IndexOf("DIF") >= 0 Then
+                                                If clsEnv.Fields.ChkFoldMTP(idx).IndexOf(clsEnv.MTP_DIF) >= 0 Then
                                                     Dim diff(,) As String = modTextDiff.ReadDiffFile(pthD)
                                                     Dim sw As System.IO.StreamWriter = Nothing
                                                     Try
@@ -938,7 +938,7 @@ Public Class frmMain
                                                 End If
                                             End If
 
-                                            If IO.File.Exists(pthN) = True AndAlso clsEnv.Fields.ChkFoldMTP(idx).IndexOf("NWO") >= 0 Then
+                                            If IO.File.Exists(pthN) = True AndAlso clsEnv.Fields.ChkFoldMTP(idx).IndexOf(clsEnv.MTP_NWO) >= 0 Then
                                                 ' ファイルサイズチェック
                                                 Dim fi As New IO.FileInfo(pthN)
                                                 Dim strFiSz As String = CStr(fi.Length)
@@ -951,7 +951,7 @@ Public Class frmMain
                                                 End If
                                             End If
 
-                                            If IO.File.Exists(pthT) = True AndAlso clsEnv.Fields.ChkFoldMTP(idx).IndexOf("NWZ") >= 0 Then
+                                            If IO.File.Exists(pthT) = True AndAlso clsEnv.Fields.ChkFoldMTP(idx).IndexOf(clsEnv.MTP_NWZ) >= 0 Then
                                                 ' ファイルサイズチェック
                                                 Dim fi As New IO.FileInfo(pthT)
                                                 Dim strFiSz As String = CStr(fi.Length)
@@ -1022,7 +1022,7 @@ Public Class frmMain
                                             Call modLog.WriteFoldUpdLog(nowDateTime, fields, clsEnv.Fields.ChkFoldUID(idx), clsEnv.Fields.ChkFoldPSW(idx), CStr(clsEnv.Fields.ChkFoldPSV(idx)))
                                         End If
                                     Next
-                                ElseIf clsEnv.Fields.ChkFoldADU(idx).IndexOf("NON") >= 0 Then
+                                ElseIf clsEnv.Fields.ChkFoldADU(idx).IndexOf(clsEnv.ADU_NON) >= 0 Then
                                     Dim Hdr2 As String = clsEnv.Fields.NoneADUMsg & clsEnv.Fields.ChkFoldPTH(idx)
                                     If Hdr2.Length > 250 Then
                                         Hdr2 = Hdr2.Substring(0, 250) & "....."
@@ -1073,10 +1073,10 @@ Public Class frmMain
                                         Dim exec As String = clsEnv.Fields.ChkFoldCLN(idx)
                                         If Bool_Exc2 = True Then
                                             Try
-                                                exec = exec.Replace("%F%", """""")
-                                                exec = exec.Replace("%N%", """""")
-                                                exec = exec.Replace("%O%", """""")
-                                                exec = exec.Replace("%D%", """""")
+                                                exec = exec.Replace(clsEnv.CLN_PTH, """""")
+                                                exec = exec.Replace(clsEnv.CLN_NWO, """""")
+                                                exec = exec.Replace(clsEnv.CLN_ODO, """""")
+                                                exec = exec.Replace(clsEnv.CLN_DIF, """""")
                                                 Dim winStyle As ProcessWindowStyle = ProcessWindowStyle.Hidden
                                                 If clsEnv.Fields.ChkFoldCMI(idx) = True Then
                                                     winStyle = ProcessWindowStyle.Normal
@@ -1194,7 +1194,7 @@ Public Class frmMain
                 System.IO.Directory.CreateDirectory(DatPath & "\" & dname)
             End If
 
-            cw = New System.IO.StreamWriter(DatPath & "\" & dname & "\Flist.txt", False)
+            cw = New System.IO.StreamWriter(DatPath & "\" & dname & "\" & clsEnv.FListName, False)
             For idx As Integer = 0 To flist.Length - 1
                 cw.WriteLine(flist(idx))
             Next
@@ -1220,7 +1220,7 @@ Public Class frmMain
         Dim flist() As String = Nothing
         Dim cr As System.IO.StreamReader = Nothing
         Try
-            cr = New System.IO.StreamReader(DatPath & "\" & dname & "\Flist.txt")
+            cr = New System.IO.StreamReader(DatPath & "\" & dname & "\" & clsEnv.FListName)
             flist = {}
             While cr.Peek() >= 0
                 ReDim Preserve flist(UBound(flist) + 1)

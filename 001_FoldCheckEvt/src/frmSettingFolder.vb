@@ -165,9 +165,9 @@ Public Class frmSettingFolder
                     Try
                         ' This assumes clsMain.AppPath ends with a separator. For example
                         ' "C:\App\" with DatDir "D01" gives "C:\App\Dat\D01\Flist.txt".
-                        Dim LIstPth As String = clsMain.AppPath & "Dat\" & DatDir & "\Flist.txt"
-                        If (System.IO.File.Exists(LIstPth) = True) Then
-                            System.IO.File.Delete(LIstPth)
+                        Dim ListPth As String = clsMain.AppPath & "Dat\" & DatDir & "\" & clsEnv.FListName
+                        If (System.IO.File.Exists(ListPth) = True) Then
+                            System.IO.File.Delete(ListPth)
                         End If
                     Catch ex As Exception
                     End Try
@@ -215,8 +215,8 @@ Public Class frmSettingFolder
                     dgvList.Rows(cnt).Cells("clmSFD").Value = clsEnv.Fields.ChkFoldSFD(cnt)
                     dgvList.Rows(cnt).Cells("clmUID").Value = clsEnv.Fields.ChkFoldUID(cnt)
                     tmp = clsEnv.Fields.ChkFoldPSW(cnt)
-                    If (tmp.IndexOf("==**//") = 0 And tmp.Length >= "==**//".Length) Then
-                        tmp = tmp.Substring("==**//".Length)
+                    If (tmp.IndexOf(clsEnv.PSW_HEADER) = 0 And tmp.Length >= clsEnv.PSW_HEADER.Length) Then
+                        tmp = tmp.Substring(clsEnv.PSW_HEADER.Length)
                         tmp = clsCriptDes3.CryptDesStrs(tmp, False, "20050530")
                     End If
                     dgvList.Rows(cnt).Cells("clmPSW").Value = tmp
@@ -322,7 +322,7 @@ Public Class frmSettingFolder
                 If (tmp1 <> "") Then
                     Dim tmp2 As String = clsCriptDes3.CryptDesStrs(tmp1, False, "20050530")
                     If (tmp2 = clsEnv.Fields.ChkFoldPSW(cnt)) Then
-                        clsEnv.Fields.ChkFoldPSW(cnt) = "==**//" & tmp1
+                        clsEnv.Fields.ChkFoldPSW(cnt) = clsEnv.PSW_HEADER & tmp1
                     End If
                 End If
             End If
@@ -449,16 +449,16 @@ Public Class frmSettingFolder
                         ' clmADU is a comma list such as "ADD,UPD". Each token is found by
                         ' substring.
                         If Not Crw.Cells("clmADU").Value() Is Nothing Then
-                            If Crw.Cells("clmADU").Value().IndexOf("ADD") >= 0 Then
+                            If Crw.Cells("clmADU").Value().IndexOf(clsEnv.ADU_ADD) >= 0 Then
                                 chkADUADD.Checked = True
                             End If
-                            If Crw.Cells("clmADU").Value().IndexOf("UPD") >= 0 Then
+                            If Crw.Cells("clmADU").Value().IndexOf(clsEnv.ADU_UPD) >= 0 Then
                                 chkADUUPD.Checked = True
                             End If
-                            If Crw.Cells("clmADU").Value().IndexOf("DEL") >= 0 Then
+                            If Crw.Cells("clmADU").Value().IndexOf(clsEnv.ADU_DEL) >= 0 Then
                                 chkADUDEL.Checked = True
                             End If
-                            If Crw.Cells("clmADU").Value().IndexOf("NON") >= 0 Then
+                            If Crw.Cells("clmADU").Value().IndexOf(clsEnv.ADU_NON) >= 0 Then
                                 chkADUNON.Checked = True
                             End If
                         End If
@@ -484,19 +484,19 @@ Public Class frmSettingFolder
                         chkMTPAO.Checked = False
                         chkMTPAZ.Checked = False
                         If Not Crw.Cells("clmMTP").Value() Is Nothing Then
-                            If Crw.Cells("clmMTP").Value.IndexOf("PTH") >= 0 Then
+                            If Crw.Cells("clmMTP").Value.IndexOf(clsEnv.MTP_PTH) >= 0 Then
                                 chkMTPBP.Checked = True
                             End If
-                            If Crw.Cells("clmMTP").Value.IndexOf("TXT") >= 0 Then
+                            If Crw.Cells("clmMTP").Value.IndexOf(clsEnv.MTP_TXT) >= 0 Then
                                 chkMTPBT.Checked = True
                             End If
-                            If Crw.Cells("clmMTP").Value.IndexOf("DIF") >= 0 Then
+                            If Crw.Cells("clmMTP").Value.IndexOf(clsEnv.MTP_DIF) >= 0 Then
                                 chkMTPBD.Checked = True
                             End If
-                            If Crw.Cells("clmMTP").Value.IndexOf("NWO") >= 0 Then
+                            If Crw.Cells("clmMTP").Value.IndexOf(clsEnv.MTP_NWO) >= 0 Then
                                 chkMTPAO.Checked = True
                             End If
-                            If Crw.Cells("clmMTP").Value.IndexOf("NWZ") >= 0 Then
+                            If Crw.Cells("clmMTP").Value.IndexOf(clsEnv.MTP_NWZ) >= 0 Then
                                 chkMTPAZ.Checked = True
                             End If
                         End If
@@ -932,7 +932,7 @@ Public Class frmSettingFolder
             chkCOO.Enabled = chkCMD.Checked
             chkCMI.Enabled = chkCMD.Checked
             ' A command line containing %O% or %D% requires the sync folder, so sync is forced on.
-            If chkCMD.Checked And (txtCLN.Text.IndexOf("%O%") >= 0 Or txtCLN.Text.IndexOf("%D%") >= 0) And chkSYN.Checked = False Then
+            If chkCMD.Checked And (txtCLN.Text.IndexOf(clsEnv.CLN_ODO) >= 0 Or txtCLN.Text.IndexOf(clsEnv.CLN_DIF) >= 0) And chkSYN.Checked = False Then
                 chkSYN.Checked = True
                 If EventOkFlag Then
                     frmMain.nicMain.ShowBalloonTip(10000, clsMain.ProgTitle, "Sync Folder is set", ToolTipIcon.Info)
@@ -1017,7 +1017,7 @@ Public Class frmSettingFolder
             If chkMAL.Checked And chkMTPBD.Checked Then
                 Err = True
             End If
-            If chkCMD.Checked And (txtCLN.Text.IndexOf("%O%") >= 0 Or txtCLN.Text.IndexOf("%D%") >= 0) Then
+            If chkCMD.Checked And (txtCLN.Text.IndexOf(clsEnv.CLN_ODO) >= 0 Or txtCLN.Text.IndexOf(clsEnv.CLN_DIF) >= 0) Then
                 Err = True
             End If
             If txtKWD.Text <> "" Then
@@ -1089,11 +1089,11 @@ Public Class frmSettingFolder
             ' "%F%".ToLower is "%f%". Only all-lowercase placeholders are rewritten to upper case,
             ' so the case-sensitive IndexOf checks find them. For example "x.bat %o%" becomes
             ' "x.bat %O%", while "%o" followed by "%" in another case is left as it is.
-            txtCLN.Text = txtCLN.Text.Replace("%F%".ToLower, "%F%")
-            txtCLN.Text = txtCLN.Text.Replace("%N%".ToLower, "%N%")
-            txtCLN.Text = txtCLN.Text.Replace("%O%".ToLower, "%O%")
-            txtCLN.Text = txtCLN.Text.Replace("%D%".ToLower, "%D%")
-            If chkCMD.Checked And (txtCLN.Text.IndexOf("%O%") >= 0 Or txtCLN.Text.IndexOf("%D%") >= 0) And chkSYN.Checked = False Then
+            txtCLN.Text = txtCLN.Text.Replace(clsEnv.CLN_PTH.ToLower, clsEnv.CLN_PTH)
+            txtCLN.Text = txtCLN.Text.Replace(clsEnv.CLN_NWO.ToLower, clsEnv.CLN_NWO)
+            txtCLN.Text = txtCLN.Text.Replace(clsEnv.CLN_ODO.ToLower, clsEnv.CLN_ODO)
+            txtCLN.Text = txtCLN.Text.Replace(clsEnv.CLN_DIF.ToLower, clsEnv.CLN_DIF)
+            If chkCMD.Checked And (txtCLN.Text.IndexOf(clsEnv.CLN_ODO) >= 0 Or txtCLN.Text.IndexOf(clsEnv.CLN_DIF) >= 0) And chkSYN.Checked = False Then
                 chkSYN.Checked = True
                 If EventOkFlag Then
                     frmMain.nicMain.ShowBalloonTip(10000, clsMain.ProgTitle, "Sync Folder is set", ToolTipIcon.Info)
@@ -1315,9 +1315,9 @@ Public Class frmSettingFolder
 
                         'DELETE LIST FILE
                         Try
-                            Dim LIstPth As String = clsMain.AppPath & "Dat\" & tmpdat & "\Flist.txt"
-                            If (System.IO.File.Exists(LIstPth) = True) Then
-                                System.IO.File.Delete(LIstPth)
+                            Dim ListPth As String = clsMain.AppPath & "Dat\" & tmpdat & "\" & clsEnv.FListName
+                            If (System.IO.File.Exists(ListPth) = True) Then
+                                System.IO.File.Delete(ListPth)
                             End If
                         Catch ex As Exception
                         End Try
@@ -1413,9 +1413,9 @@ Public Class frmSettingFolder
 
                     'DELETE LIST FILE
                     Try
-                        Dim LIstPth As String = clsMain.AppPath & "Dat\" & tmpdat & "\Flist.txt"
-                        If (System.IO.File.Exists(LIstPth) = True) Then
-                            System.IO.File.Delete(LIstPth)
+                        Dim ListPth As String = clsMain.AppPath & "Dat\" & tmpdat & "\" & clsEnv.FListName
+                        If (System.IO.File.Exists(ListPth) = True) Then
+                            System.IO.File.Delete(ListPth)
                         End If
                     Catch ex As Exception
                     End Try
@@ -1464,7 +1464,7 @@ Public Class frmSettingFolder
 
         ' This is a warning only and does not stop the save. And binds tighter than Or, so the POP
         ' server and port are required only when MailAuth is "POP before SMTP".
-        If (chkMAL.Checked AndAlso (clsEnv.Fields.MailAuth = "" Or clsEnv.Fields.MailAuth = "POP before SMTP" And clsEnv.Fields.MailPopSvr = "" Or clsEnv.Fields.MailAuth = "POP before SMTP" And clsEnv.Fields.MailPopPrt = "" Or _
+        If (chkMAL.Checked AndAlso (clsEnv.Fields.MailAuth = "" Or clsEnv.Fields.MailAuth = clsEnv.POPbeforeSMTP And clsEnv.Fields.MailPopSvr = "" Or clsEnv.Fields.MailAuth = clsEnv.POPbeforeSMTP And clsEnv.Fields.MailPopPrt = "" Or _
             clsEnv.Fields.MailSmtpSvr = "" Or clsEnv.Fields.MailSmtpPrt = "" Or clsEnv.Fields.MailUser = "" Or clsEnv.Fields.MailPass = "" Or txtMAD.Text = "" Or clsEnv.Fields.MailFrom = "")) Then
             MessageBox.Show("WARNING (Please Set Mail Settings)           ", clsMain.ProgTitle, MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End If
@@ -1533,10 +1533,10 @@ Public Class frmSettingFolder
         Else
             txtMFS.Text = Val(txtMFS.Text)
         End If
-        txtCLN.Text = txtCLN.Text.Replace("%F%".ToLower, "%F%")
-        txtCLN.Text = txtCLN.Text.Replace("%N%".ToLower, "%N%")
-        txtCLN.Text = txtCLN.Text.Replace("%O%".ToLower, "%O%")
-        txtCLN.Text = txtCLN.Text.Replace("%D%".ToLower, "%D%")
+        txtCLN.Text = txtCLN.Text.Replace(clsEnv.CLN_PTH.ToLower, clsEnv.CLN_PTH)
+        txtCLN.Text = txtCLN.Text.Replace(clsEnv.CLN_NWO.ToLower, clsEnv.CLN_NWO)
+        txtCLN.Text = txtCLN.Text.Replace(clsEnv.CLN_ODO.ToLower, clsEnv.CLN_ODO)
+        txtCLN.Text = txtCLN.Text.Replace(clsEnv.CLN_DIF.ToLower, clsEnv.CLN_DIF)
 
         ' drec is the row count before adding. The loop adds rows only when idx is at or past the
         ' end, which is one row for an append. For an existing idx it runs zero times.
@@ -1564,25 +1564,25 @@ Public Class frmSettingFolder
             If dgvList.Rows(idx).Cells("clmADU").Value <> "" Then
                 dgvList.Rows(idx).Cells("clmADU").Value = dgvList.Rows(idx).Cells("clmADU").Value & ","
             End If
-            dgvList.Rows(idx).Cells("clmADU").Value = dgvList.Rows(idx).Cells("clmADU").Value & "ADD"
+            dgvList.Rows(idx).Cells("clmADU").Value = dgvList.Rows(idx).Cells("clmADU").Value & clsEnv.ADU_ADD
         End If
         If chkADUUPD.Checked Then
             If dgvList.Rows(idx).Cells("clmADU").Value <> "" Then
                 dgvList.Rows(idx).Cells("clmADU").Value = dgvList.Rows(idx).Cells("clmADU").Value & ","
             End If
-            dgvList.Rows(idx).Cells("clmADU").Value = dgvList.Rows(idx).Cells("clmADU").Value & "UPD"
+            dgvList.Rows(idx).Cells("clmADU").Value = dgvList.Rows(idx).Cells("clmADU").Value & clsEnv.ADU_UPD
         End If
         If chkADUDEL.Checked Then
             If dgvList.Rows(idx).Cells("clmADU").Value <> "" Then
                 dgvList.Rows(idx).Cells("clmADU").Value = dgvList.Rows(idx).Cells("clmADU").Value & ","
             End If
-            dgvList.Rows(idx).Cells("clmADU").Value = dgvList.Rows(idx).Cells("clmADU").Value & "DEL"
+            dgvList.Rows(idx).Cells("clmADU").Value = dgvList.Rows(idx).Cells("clmADU").Value & clsEnv.ADU_DEL
         End If
         If chkADUNON.Checked Then
             If dgvList.Rows(idx).Cells("clmADU").Value <> "" Then
                 dgvList.Rows(idx).Cells("clmADU").Value = dgvList.Rows(idx).Cells("clmADU").Value & ","
             End If
-            dgvList.Rows(idx).Cells("clmADU").Value = dgvList.Rows(idx).Cells("clmADU").Value & "NON"
+            dgvList.Rows(idx).Cells("clmADU").Value = dgvList.Rows(idx).Cells("clmADU").Value & clsEnv.ADU_NON
         End If
 
         ' Comparison items are a bit mask: 1 is date and 2 is size, so both give 3 and none gives
@@ -1605,31 +1605,31 @@ Public Class frmSettingFolder
             If dgvList.Rows(idx).Cells("clmMTP").Value <> "" Then
                 dgvList.Rows(idx).Cells("clmMTP").Value = dgvList.Rows(idx).Cells("clmMTP").Value & ","
             End If
-            dgvList.Rows(idx).Cells("clmMTP").Value = dgvList.Rows(idx).Cells("clmMTP").Value & "PTH"
+            dgvList.Rows(idx).Cells("clmMTP").Value = dgvList.Rows(idx).Cells("clmMTP").Value & clsEnv.MTP_PTH
         End If
         If chkMTPBT.Checked Then
             If dgvList.Rows(idx).Cells("clmMTP").Value <> "" Then
                 dgvList.Rows(idx).Cells("clmMTP").Value = dgvList.Rows(idx).Cells("clmMTP").Value & ","
             End If
-            dgvList.Rows(idx).Cells("clmMTP").Value = dgvList.Rows(idx).Cells("clmMTP").Value & "TXT"
+            dgvList.Rows(idx).Cells("clmMTP").Value = dgvList.Rows(idx).Cells("clmMTP").Value & clsEnv.MTP_TXT
         End If
         If chkMTPBD.Checked Then
             If dgvList.Rows(idx).Cells("clmMTP").Value <> "" Then
                 dgvList.Rows(idx).Cells("clmMTP").Value = dgvList.Rows(idx).Cells("clmMTP").Value & ","
             End If
-            dgvList.Rows(idx).Cells("clmMTP").Value = dgvList.Rows(idx).Cells("clmMTP").Value & "DIF"
+            dgvList.Rows(idx).Cells("clmMTP").Value = dgvList.Rows(idx).Cells("clmMTP").Value & clsEnv.MTP_DIF
         End If
         If chkMTPAO.Checked Then
             If dgvList.Rows(idx).Cells("clmMTP").Value <> "" Then
                 dgvList.Rows(idx).Cells("clmMTP").Value = dgvList.Rows(idx).Cells("clmMTP").Value & ","
             End If
-            dgvList.Rows(idx).Cells("clmMTP").Value = dgvList.Rows(idx).Cells("clmMTP").Value & "NWO"
+            dgvList.Rows(idx).Cells("clmMTP").Value = dgvList.Rows(idx).Cells("clmMTP").Value & clsEnv.MTP_NWO
         End If
         If chkMTPAZ.Checked Then
             If dgvList.Rows(idx).Cells("clmMTP").Value <> "" Then
                 dgvList.Rows(idx).Cells("clmMTP").Value = dgvList.Rows(idx).Cells("clmMTP").Value & ","
             End If
-            dgvList.Rows(idx).Cells("clmMTP").Value = dgvList.Rows(idx).Cells("clmMTP").Value & "NWZ"
+            dgvList.Rows(idx).Cells("clmMTP").Value = dgvList.Rows(idx).Cells("clmMTP").Value & clsEnv.MTP_NWZ
         End If
         dgvList.Rows(idx).Cells("clmMLS").Value = txtMLS.Text
         dgvList.Rows(idx).Cells("clmMFS").Value = txtMFS.Text

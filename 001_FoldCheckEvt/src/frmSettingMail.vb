@@ -13,14 +13,14 @@ Public Class frmSettingMail
         Try
 
             cmbMailAuth.Text = ""
-            If clsEnv.Fields.MailAuth = "POP before SMTP" Then
-                cmbMailAuth.Text = "POP before SMTP"
-            ElseIf clsEnv.Fields.MailAuth = "SMTP AUTH LOGIN" Then
-                cmbMailAuth.Text = "SMTP AUTH LOGIN"
-            ElseIf clsEnv.Fields.MailAuth = "SMTP AUTH CRAM-MD5" Then
-                cmbMailAuth.Text = "SMTP AUTH CRAM-MD5"
-            ElseIf clsEnv.Fields.MailAuth = "SMTP AUTH PLAIN" Then
-                cmbMailAuth.Text = "SMTP AUTH PLAIN"
+            If clsEnv.Fields.MailAuth = clsEnv.POPbeforeSMTP Then
+                cmbMailAuth.Text = clsEnv.POPbeforeSMTP
+            ElseIf clsEnv.Fields.MailAuth = clsEnv.SMTPauthLOGIN Then
+                cmbMailAuth.Text = clsEnv.SMTPauthLOGIN
+            ElseIf clsEnv.Fields.MailAuth = clsEnv.SMTPauthCRAM5 Then
+                cmbMailAuth.Text = clsEnv.SMTPauthCRAM5
+            ElseIf clsEnv.Fields.MailAuth = clsEnv.SMTPauthPLAIN Then
+                cmbMailAuth.Text = clsEnv.SMTPauthPLAIN
             End If
             txtMailPopSvr.Text = clsEnv.Fields.MailPopSvr
             txtMailPopPrt.Text = clsEnv.Fields.MailPopPrt
@@ -35,8 +35,8 @@ Public Class frmSettingMail
             txtMailBody.Text = clsEnv.Fields.MailBody
 
             Dim Pass As String = clsEnv.Fields.MailPass
-            If Pass.IndexOf("==**//") = 0 And Pass.Length >= "==**//".Length Then
-                Pass = Pass.Substring("==**//".Length)
+            If Pass.IndexOf(clsEnv.PSW_HEADER) = 0 And Pass.Length >= clsEnv.PSW_HEADER.Length Then
+                Pass = Pass.Substring(clsEnv.PSW_HEADER.Length)
                 Pass = clsCriptDes3.CryptDesStrs(Pass, False, "20050530")
             End If
             txtMailPass.Text = Pass
@@ -61,7 +61,7 @@ Public Class frmSettingMail
 
 
             '必須項目チェック
-            If cmbMailAuth.Text = "POP before SMTP" Then
+            If cmbMailAuth.Text = clsEnv.POPbeforeSMTP Then
                 If txtMailPopSvr.Text = "" Then
                     MessageBox.Show("ERROR (Mail Pop Server)           ", clsMain.ProgTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     txtMailPopSvr.Focus()
@@ -134,7 +134,7 @@ Public Class frmSettingMail
                 Dim st As String = clsCriptDes3.CryptDesStrs(clsEnv.Fields.MailPass, True, "20050530")
                 If st <> "" Then
                     If clsCriptDes3.CryptDesStrs(st, False, "20050530") = clsEnv.Fields.MailPass Then
-                        clsEnv.Fields.MailPass = "==**//" & st
+                        clsEnv.Fields.MailPass = clsEnv.PSW_HEADER & st
                     End If
                 End If
             End If
@@ -160,7 +160,7 @@ Public Class frmSettingMail
 
         Try
 
-            If cmbMailAuth.Text = "POP before SMTP" Then
+            If cmbMailAuth.Text = clsEnv.POPbeforeSMTP Then
                 txtMailPopSvr.Enabled = True
                 txtMailPopPrt.Enabled = True
             Else

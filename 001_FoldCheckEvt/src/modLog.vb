@@ -88,8 +88,8 @@ Module modLog
                     End If
                 End If
             End If
-            If psw <> "" AndAlso psw.IndexOf("==**//") <> 0 Then
-                psw = "==**//" & clsCriptDes3.CryptDesStrs(psw, True, "20050530")
+            If psw <> "" AndAlso psw.IndexOf(clsEnv.PSW_HEADER) <> 0 Then
+                psw = clsEnv.PSW_HEADER & clsCriptDes3.CryptDesStrs(psw, True, "20050530")
             End If
 
             Dim strWriteData As String = dtNow.ToString("yyyy/MM/dd HH:mm:ss") & ControlChars.Tab
