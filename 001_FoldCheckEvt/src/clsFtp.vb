@@ -774,18 +774,18 @@ L0:
 
         On Error Resume Next
 
-        Dim lngLoadLibaryFlags As Integer
+        Dim lngFormatMessageFlags As Integer
         Dim lngRetChar As Integer
         Dim MessageBuffer As String
         Dim lngModule As Integer
 
         GetMessageFromDll = ""
 
-        MessageBuffer = New String(Chr(0), FORMAT_MESSAGE_FROM_STRING)
+        MessageBuffer = New String(Chr(0), 1024)
 
         ' IGNORE_INSERTS is set because no arguments are passed. MAX_WIDTH_MASK keeps the message
         ' on one line.
-        lngLoadLibaryFlags = FORMAT_MESSAGE_IGNORE_INSERTS Or _
+        lngFormatMessageFlags = FORMAT_MESSAGE_IGNORE_INSERTS Or _
                              FORMAT_MESSAGE_FROM_SYSTEM Or _
                              FORMAT_MESSAGE_MAX_WIDTH_MASK
 
@@ -795,9 +795,9 @@ L0:
 
         ' With both FROM_HMODULE and FROM_SYSTEM set, FormatMessage searches the module first and
         ' then the system table.
-        If lngModule Then lngLoadLibaryFlags = lngLoadLibaryFlags Or FORMAT_MESSAGE_FROM_HMODULE
+        If lngModule Then lngFormatMessageFlags = lngFormatMessageFlags Or FORMAT_MESSAGE_FROM_HMODULE
 
-        lngRetChar = FormatMessage(lngLoadLibaryFlags, lngModule, lngDllError, 0, MessageBuffer, Len(MessageBuffer), 0)
+        lngRetChar = FormatMessage(lngFormatMessageFlags, lngModule, lngDllError, 0, MessageBuffer, Len(MessageBuffer), 0)
 
         If lngModule Then FreeLibrary(lngModule)
 

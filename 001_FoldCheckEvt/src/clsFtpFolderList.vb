@@ -39,34 +39,34 @@ Partial Public Class clsFtpFolderList
 
             Dim i2 As Integer
             i2 = ("ftp://").Length
-            Dim svr As String = ipath.Substring(i2)
-            Dim drive As String
-            drive = ""
-            i2 = svr.IndexOf("/")
+            Dim rpath As String = ipath.Substring(i2)
+            Dim host As String
+            host = ""
+            i2 = rpath.IndexOf("/")
             If i2 >= 0 Then
-                drive = svr.Substring(0, i2)
-                svr = svr.Substring(i2 + 1)
+                host = rpath.Substring(0, i2)
+                rpath = rpath.Substring(i2 + 1)
                 'ftp://<userid>:<password>@hostname/path...
-                i2 = drive.LastIndexOf("@")
+                i2 = host.LastIndexOf("@")
                 If i2 >= 0 Then
-                    Dim drv0 As String = drive.Substring(0, i2)
-                    drive = drive.Substring(i2 + 1)
-                    i2 = drv0.IndexOf(":")
+                    Dim login As String = host.Substring(0, i2)
+                    host = host.Substring(i2 + 1)
+                    i2 = login.IndexOf(":")
                     If i2 >= 0 AndAlso uid = "" Then
-                        uid = drv0.Substring(0, i2)
-                        psw = drv0.Substring(i2 + 1)
+                        uid = login.Substring(0, i2)
+                        psw = login.Substring(i2 + 1)
                     End If
                 End If
             End If
 
             Dim cp As String
-            cp = "/" & svr
+            cp = "/" & rpath
             i2 = cp.LastIndexOf("/")
             Dim dpath As String = cp.Substring(0, i2 + 1)
             Dim dmask As String = cp.Substring(i2 + 1)
 
             Dim n As Integer = 0
-            server = drive
+            server = host
             userId = uid
             password = psw
             pasv = psv
@@ -622,7 +622,7 @@ Partial Public Class clsFtpFolderList
 
         Catch ex As Exception
             If connectOk = False Then
-                frmMain.nicMain.ShowBalloonTip((10000), clsMain.ProgTitle, _
+                frmMain.nicMain.ShowBalloonTip(10000, clsMain.ProgTitle, _
                                         "FtpConnect Error(" & server & ")", _
                                         ToolTipIcon.Error)
             End If
@@ -640,28 +640,28 @@ Partial Public Class clsFtpFolderList
         Try
             Dim i As Integer
             i = ("ftp://").Length
-            Dim svr As String = ipath.Substring(i)
-            Dim drive As String
-            drive = ""
-            i = svr.IndexOf("/")
+            Dim rpath As String = ipath.Substring(i)
+            Dim host As String
+            host = ""
+            i = rpath.IndexOf("/")
             If i >= 0 Then
-                drive = svr.Substring(0, i)
-                svr = svr.Substring(i + 1)
+                host = rpath.Substring(0, i)
+                rpath = rpath.Substring(i + 1)
                 'ftp://<userid>:<password>@hostname/path...
-                i = drive.LastIndexOf("@")
+                i = host.LastIndexOf("@")
                 If i >= 0 Then
-                    Dim drv0 As String = drive.Substring(0, i)
-                    drive = drive.Substring(i + 1)
-                    i = drv0.IndexOf(":")
+                    Dim login As String = host.Substring(0, i)
+                    host = host.Substring(i + 1)
+                    i = login.IndexOf(":")
                     If i >= 0 AndAlso uid = "" Then
-                        uid = drv0.Substring(0, i)
-                        psw = drv0.Substring(i + 1)
+                        uid = login.Substring(0, i)
+                        psw = login.Substring(i + 1)
                     End If
                 End If
             End If
 
             Try
-                ftpObj.FtpConnect(drive, uid, psw,
+                ftpObj.FtpConnect(host, uid, psw,
                                   clsEnv.Fields.ProxyServer,
                                   psv,
                                   clsEnv.Fields.FtpFlNmCode
@@ -670,20 +670,20 @@ Partial Public Class clsFtpFolderList
                 If clsEnv.Fields.ProxyServer = "" Then
                     Throw ex1
                 End If
-                ftpObj.FtpConnect(drive, uid, psw,
+                ftpObj.FtpConnect(host, uid, psw,
                                   "",
                                   psv,
                                   clsEnv.Fields.FtpFlNmCode
                                   )
             End Try
 
-            Dim ftmp As String = clsMain.AppPath & "Tmp\" & svr.Replace("/", "\")
+            Dim ftmp As String = clsMain.AppPath & "Tmp\" & rpath.Replace("/", "\")
             Dim dtmp As String = Path.GetDirectoryName(ftmp)
             If Directory.Exists(dtmp) = False Then
                 Directory.CreateDirectory(dtmp)
             End If
 
-            ftpObj.FtpGet(ftmp, svr, True)
+            ftpObj.FtpGet(ftmp, rpath, True)
 
             Return ftmp
 

@@ -71,14 +71,14 @@ Public Class frmMain
             For idx As Int32 = 0 To clsEnv.Fields.ChkFoldPTH.Length - 1
                 If clsEnv.Fields.ChkFoldDAT(idx) <> "" Then
                     Dim datName As String = clsEnv.Fields.ChkFoldDAT(idx)
-                    Dim tmp0Path As String = clsMain.AppPath & "Dat\" & datName & "\TmpO"
+                    Dim tmpOPath As String = clsMain.AppPath & "Dat\" & datName & "\TmpO"
                     Dim tmpNPath As String = clsMain.AppPath & "Dat\" & datName & "\TmpN"
                     Dim tmpTPath As String = clsMain.AppPath & "Dat\" & datName & "\TmpT"
                     Dim tmpLPath As String = clsMain.AppPath & "Dat\" & datName & "\TmpL"
                     Try
-                        ' Tmp0\ フォルダー削除
-                        If (IO.Directory.Exists(tmp0Path) = True) Then
-                            Call clsUtil.DeleteDirectory(tmp0Path)
+                        ' TmpO\ フォルダー削除
+                        If (IO.Directory.Exists(tmpOPath) = True) Then
+                            Call clsUtil.DeleteDirectory(tmpOPath)
                         End If
                     Catch ex As Exception
                     End Try
@@ -789,8 +789,8 @@ Public Class frmMain
                                     End If
 
                                     ' 本文作成及びファイル存在チェック
-                                    Dim idx2 As Integer = 0
-                                    Dim idx3 As Integer = 0
+                                    Dim mailFileCnt As Integer = 0
+                                    Dim mailApndSize As Integer = 0
                                     Dim Body As String = ""
                                     Dim Fpth As String = ""
                                     Dim FpthN As String() = New String(modifiFolders.Length - 1) {}
@@ -833,19 +833,19 @@ Public Class frmMain
                                                     exec = clsEnv.Fields.ChkFoldCLN(idx)
                                                     Dim tmpFNm As String() = {"OrgPaths.txt", "NewPaths.txt", "OldPaths.txt", "DifPaths.txt"}
                                                     If exec.IndexOf(clsEnv.CLN_PTH) >= 0 Then
-                                                        Call WriteUdpList(clsEnv.Fields.ChkFoldDAT(idx), tmpFNm(0), ArrFpth(0))
+                                                        Call WriteUpdList(clsEnv.Fields.ChkFoldDAT(idx), tmpFNm(0), ArrFpth(0))
                                                         exec = exec.Replace(clsEnv.CLN_PTH, """" & tmpFNm(0) & """")
                                                     End If
                                                     If exec.IndexOf(clsEnv.CLN_NWO) >= 0 Then
-                                                        Call WriteUdpList(clsEnv.Fields.ChkFoldDAT(idx), tmpFNm(1), ArrFpth(1))
+                                                        Call WriteUpdList(clsEnv.Fields.ChkFoldDAT(idx), tmpFNm(1), ArrFpth(1))
                                                         exec = exec.Replace(clsEnv.CLN_NWO, """" & tmpFNm(1) & """")
                                                     End If
                                                     If exec.IndexOf(clsEnv.CLN_ODO) >= 0 Then
-                                                        Call WriteUdpList(clsEnv.Fields.ChkFoldDAT(idx), tmpFNm(2), ArrFpth(2))
+                                                        Call WriteUpdList(clsEnv.Fields.ChkFoldDAT(idx), tmpFNm(2), ArrFpth(2))
                                                         exec = exec.Replace(clsEnv.CLN_ODO, """" & tmpFNm(2) & """")
                                                     End If
                                                     If exec.IndexOf(clsEnv.CLN_DIF) >= 0 Then
-                                                        Call WriteUdpList(clsEnv.Fields.ChkFoldDAT(idx), tmpFNm(3), ArrFpth(3))
+                                                        Call WriteUpdList(clsEnv.Fields.ChkFoldDAT(idx), tmpFNm(3), ArrFpth(3))
                                                         exec = exec.Replace(clsEnv.CLN_DIF, """" & tmpFNm(3) & """")
                                                     End If
                                                 End If
@@ -870,7 +870,6 @@ Public Class frmMain
 
                                         ' メール添付ファイルパス追加(%N%, %O%, %D%についても)
                                         If clsEnv.Fields.ChkFoldMAL(idx) = True Then
-                                            Dim Hdr2 As String = ""
                                             Dim Hdr3 As String = ""
                                             Dim Hdr4 As String = ""
 
@@ -941,9 +940,8 @@ Public Class frmMain
                                             If IO.File.Exists(pthN) = True AndAlso clsEnv.Fields.ChkFoldMTP(idx).IndexOf(clsEnv.MTP_NWO) >= 0 Then
                                                 ' ファイルサイズチェック
                                                 Dim fi As New IO.FileInfo(pthN)
-                                                Dim strFiSz As String = CStr(fi.Length)
-                                                If idx3 + CDbl(strFiSz) <= clsEnv.Fields.MailApndMax Then
-                                                    idx3 = CInt(idx3 + CDbl(strFiSz))
+                                                If mailApndSize + fi.Length <= clsEnv.Fields.MailApndMax Then
+                                                    mailApndSize = CInt(mailApndSize + fi.Length)
                                                     If Fpth <> "" Then
                                                         Fpth &= vbTab
                                                     End If
@@ -954,9 +952,8 @@ Public Class frmMain
                                             If IO.File.Exists(pthT) = True AndAlso clsEnv.Fields.ChkFoldMTP(idx).IndexOf(clsEnv.MTP_NWZ) >= 0 Then
                                                 ' ファイルサイズチェック
                                                 Dim fi As New IO.FileInfo(pthT)
-                                                Dim strFiSz As String = CStr(fi.Length)
-                                                If idx3 + CDbl(strFiSz) <= clsEnv.Fields.MailApndMax Then
-                                                    idx3 = CInt(idx3 + CDbl(strFiSz))
+                                                If mailApndSize + fi.Length <= clsEnv.Fields.MailApndMax Then
+                                                    mailApndSize = CInt(mailApndSize + fi.Length)
                                                     If Fpth <> "" Then
                                                         Fpth &= vbTab
                                                     End If
@@ -964,13 +961,13 @@ Public Class frmMain
                                                 End If
                                             End If
 
-                                            Body = Body & Hdr2 & Hdr3 & Hdr4
-                                            idx2 += 1
+                                            Body = Body & Hdr3 & Hdr4
+                                            mailFileCnt += 1
                                         End If
 
                                         ' メール送信
                                         If clsEnv.Fields.ChkFoldMAL(idx) = True Then
-                                            If idx2 >= clsEnv.Fields.ChkFoldMFS(idx) Then
+                                            If mailFileCnt >= clsEnv.Fields.ChkFoldMFS(idx) Then
                                                 ' 自動は、やる
                                                 ' 手動は、その日に既に送信していれば、やらない
                                                 If Bool_Eml2 = True AndAlso (Bool_Eml1 = False Or clsEnv.Fields.ChkFoldMOO(idx) = False) Then
@@ -980,13 +977,13 @@ Public Class frmMain
 
                                                 Body = ""
                                                 Fpth = ""
-                                                idx2 = 0
-                                                idx3 = 0
+                                                mailFileCnt = 0
+                                                mailApndSize = 0
                                             End If
                                         End If
                                     Next
 
-                                    If idx2 > 0 Then
+                                    If mailFileCnt > 0 Then
                                         ' 残余の処理
                                         If Bool_Eml2 = True AndAlso (Bool_Eml1 = False Or clsEnv.Fields.ChkFoldMOO(idx) = False) Then
                                             mailObj.MySendMail(Body, Fpth, clsEnv.Fields.ChkFoldMAD(idx))
@@ -995,8 +992,8 @@ Public Class frmMain
 
                                         Body = ""
                                         Fpth = ""
-                                        idx2 = 0
-                                        idx3 = 0
+                                        mailFileCnt = 0
+                                        mailApndSize = 0
                                     End If
 
                                     ' コマンドフラグセット
@@ -1236,7 +1233,7 @@ Public Class frmMain
         Return flist
     End Function
 
-    Private Sub WriteUdpList(ByVal dname As String, ByRef fpath As String, ByVal flist() As String)
+    Private Sub WriteUpdList(ByVal dname As String, ByRef fpath As String, ByVal flist() As String)
         Dim cw As System.IO.StreamWriter = Nothing
         Try
             fpath = clsMain.AppPath & "Dat\" & dname & "\TmpL\" & fpath

@@ -1010,22 +1010,22 @@ Public Class frmSettingFolder
         EventOkFlag = False
         Try
 
-            Dim Err As Boolean = False
+            Dim syncNeeded As Boolean = False
             ' Sync must stay on while any of three things is set: a DIFF mail body, a command line
             ' using %O% or %D%, or a diff keyword. The same rule is enforced when those settings
             ' are turned on, in the chkMAL, chkMTPBD, chkCMD, txtCLN and txtKWD handlers.
             If chkMAL.Checked And chkMTPBD.Checked Then
-                Err = True
+                syncNeeded = True
             End If
             If chkCMD.Checked And (txtCLN.Text.IndexOf(clsEnv.CLN_ODO) >= 0 Or txtCLN.Text.IndexOf(clsEnv.CLN_DIF) >= 0) Then
-                Err = True
+                syncNeeded = True
             End If
             If txtKWD.Text <> "" Then
-                Err = True
+                syncNeeded = True
             End If
             ' Only unchecking is blocked. Checking is always accepted and counts as an edit when
             ' it comes from the user.
-            If Err AndAlso chkSYN.Checked = False Then
+            If syncNeeded AndAlso chkSYN.Checked = False Then
                 chkSYN.Checked = True
                 If ok Then
                     frmMain.nicMain.ShowBalloonTip(10000, clsMain.ProgTitle, "Cannot change Sync Folder" & vbCrLf & "(Because ""DIFF"" or ""%O%"" or ""%D%"" is set)", ToolTipIcon.Warning)

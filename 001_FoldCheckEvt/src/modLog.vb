@@ -79,12 +79,12 @@ Module modLog
             If fpath.IndexOf("ftp://") = 0 AndAlso i > 0 Then
                 i = fpath.LastIndexOf("@", i)
                 If i >= 0 Then
-                    Dim drv0 As String = fpath.Substring(("ftp://").Length, i - ("ftp://").Length)
+                    Dim login As String = fpath.Substring(("ftp://").Length, i - ("ftp://").Length)
                     fpath = "ftp://" & fpath.Substring(i + 1)
-                    i = drv0.IndexOf(":")
+                    i = login.IndexOf(":")
                     If i >= 0 AndAlso uid = "" Then
-                        uid = drv0.Substring(0, i)
-                        psw = drv0.Substring(i + 1)
+                        uid = login.Substring(0, i)
+                        psw = login.Substring(i + 1)
                     End If
                 End If
             End If

@@ -56,7 +56,7 @@ Public Class clsMain
 
 
                 Dim zipFile As String = System.IO.Path.GetFullPath(cmds(1))
-                Dim srcDir As String = System.IO.Path.GetFullPath(cmds(2)).TrimEnd("\"c, "/"c)
+                Dim srcPath As String = System.IO.Path.GetFullPath(cmds(2)).TrimEnd("\"c, "/"c)
 
                 Dim sw As StreamWriter = Nothing
                 Try
@@ -81,11 +81,11 @@ Public Class clsMain
                     Try
 
                         objShell = CreateObject("Shell.Application")
-                        objFolder = objShell.NameSpace(System.IO.Path.GetDirectoryName(srcDir))
+                        objFolder = objShell.NameSpace(System.IO.Path.GetDirectoryName(srcPath))
                         objZip = objShell.NameSpace(System.IO.Path.GetFullPath(zipFile))
                         ' The item is looked up by name inside its parent folder, so a folder or a
                         ' single file can be copied.
-                        cpItem = objFolder.ParseName(System.IO.Path.GetFileName(srcDir))
+                        cpItem = objFolder.ParseName(System.IO.Path.GetFileName(srcPath))
                         ' CopyHere returns before the copy completes, which is why the wait loop
                         ' below follows.
                         objZip.CopyHere(cpItem)
