@@ -64,9 +64,6 @@ Public Class clsUtil
                 s = args.Substring(i, 1)
                 If s = """" Then
                     args2 &= s
-                    If isDQ Then
-                        args2 = args2
-                    End If
                     isDQ = Not isDQ
                 Else
                     If isDQ Then

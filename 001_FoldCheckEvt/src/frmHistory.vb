@@ -206,7 +206,6 @@ Public Class frmHistory
                 Dim rowidx As Integer = -1
                 Dim msg_b1 As String = ""
                 Dim msg_b2 As String = ""
-                Dim cnt_b1 As Integer = 0
                 Dim cnt_b2 As Integer = 0
                 Dim cells As DataGridViewSelectedCellCollection = dgvList.SelectedCells
                 ' Selected cells are walked from the end. rowidx skips further cells of the same
@@ -344,7 +343,6 @@ Public Class frmHistory
                 Dim rowidx As Integer = -1
                 Dim msg_b1 As String = ""
                 Dim msg_b2 As String = ""
-                Dim cnt_b1 As Integer = 0
                 Dim cnt_b2 As Integer = 0
                 Dim cells As DataGridViewSelectedCellCollection = dgvList.SelectedCells
                 For ii As Integer = cells.Count - 1 To 0 Step -1

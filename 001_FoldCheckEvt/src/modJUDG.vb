@@ -628,12 +628,12 @@ Module modJUDG
                 End If
                 'フラグ立っていない、かつ、ベタ0x20～0x7Eの場合
             ElseIf bytCode(i) >= &H20 And bytCode(i) <= &H7E Then
-                utf7o = utf7o + 1 'やはりここは1ポイントだな・・・
+                utf7o = utf7o + SingleByteWeight 'やはりここは1ポイントだな・・・
             ElseIf (bytCode(i) >= &H0 And bytCode(i) <= &H1F) Or bytCode(i) = &H7F Then
                 If bytCode(i) = &H9 Or bytCode(i) = &HD Or bytCode(i) = &HA Then
-                    utf7o = utf7o + 1
+                    utf7o = utf7o + SingleByteWeight
                 Else
-                    utf7o = utf7o + 0.5
+                    utf7o = utf7o + BinaryByteWeight
                 End If
             End If
         Next i

@@ -197,7 +197,6 @@ Module modTextDiff
         Dim ii As Long
         Dim lastix2 As Long
         Dim lastix3 As Long
-        Dim r As String(,)
         Dim choseType As Long
         Dim oldRecCnt As Long
         Dim r_m1(,) As String
@@ -402,9 +401,7 @@ Rfalse:
 
         ReDim Preserve rtn_main(4, oldIX1)
 
-        ReDim r(0, 0)
-        r = rtn_main
-        TextDiff = r
+        TextDiff = rtn_main
 
     End Function
 
@@ -637,14 +634,11 @@ Rfalse:
     End Function
 
     Private Function MyTrim(ByVal str As String) As String
-        Dim str2 As String
-
         ' Removes every half-width space, full-width space and tab anywhere in the line, not only
         ' at the ends.
         str = Replace(str, " ", "")
         str = Replace(str, "　", "")
-        str2 = Replace(str, vbTab, "")
-        MyTrim = str2
+        MyTrim = Replace(str, vbTab, "")
     End Function
 
 End Module
