@@ -21,21 +21,21 @@ Public Class clsEnv
     '     クライアント設定の「メール認証方式」に設定する値
     '     該当方式があれば認証を行う
     '-----------------------------------------------------------------------------
-    Public Const POPbeforeSMTP As String = "POP before SMTP"
     ''' <summary>
     ''' These strings are the stored values of MailAuth, so changing their text breaks settings
     ''' files already saved.
     ''' </summary>
+    Public Const POPbeforeSMTP As String = "POP before SMTP"
     Public Const SMTPauthLOGIN As String = "SMTP AUTH LOGIN"
     Public Const SMTPauthCRAM5 As String = "SMTP AUTH CRAM-MD5"
     Public Const SMTPauthPLAIN As String = "SMTP AUTH PLAIN"
     '-----------------------------------------------------------------------------
     '   通知設定部の定数
     '-----------------------------------------------------------------------------
-    Public Const MTP_PTH As String = "PTH"                          '監視しているフォルダのファイル一覧を添付する場合
     ''' <summary>
     ''' These are the stored values of ChkFoldMTP and are persisted as text like the auth strings.
     ''' </summary>
+    Public Const MTP_PTH As String = "PTH"                          '監視しているフォルダのファイル一覧を添付する場合
     Public Const MTP_TXT As String = "TXT"                          '文字列として記載されているとおりに文字列を挿入する場合
     Public Const MTP_DIF As String = "DIF"                          '今回日時と前回日時のフォルダ内ファイル一覧の差分を挿入する場合
     Public Const MTP_NWO As String = "NWO"                          '今回日時のフォルダ内ファイル一覧を挿入する場合
@@ -43,21 +43,21 @@ Public Class clsEnv
     '-----------------------------------------------------------------------------
     '   試行の定数
     '-----------------------------------------------------------------------------
-    Public Const CLN_PTH As String = "%F%"                          '今回日時用フォルダ内ファイル一覧ファイル(TEMPフォルダ)のパスに置換
     ''' <summary>
     ''' These are placeholders inside a ChkFoldCLN command line, as in the default "Test.bat %F%".
     ''' </summary>
+    Public Const CLN_PTH As String = "%F%"                          '今回日時用フォルダ内ファイル一覧ファイル(TEMPフォルダ)のパスに置換
     Public Const CLN_NWO As String = "%N%"                          '今回日時用フォルダ内ファイル一覧ファイル(TEMPフォルダ)のバックアップファイルのパスに置換
     Public Const CLN_ODO As String = "%O%"                          '前回日時用フォルダ内ファイル一覧ファイル(TEMPフォルダ)のバックアップファイルのパスに置換
     Public Const CLN_DIF As String = "%D%"                          '上記NWOとODOの差分ファイル(TEMPフォルダ)のパスに置換
     '-----------------------------------------------------------------------------
     '   異動種別の定数
     '-----------------------------------------------------------------------------
-    Public Const ADU_ADD As String = "ADD"                          '追加のみ
     ''' <summary>
     ''' ChkFoldADU keeps these joined by commas, as in "ADD,UPD,DEL". FolderCompare writes the same
     ''' ADD, UPD and DEL tags, but tags unchanged rows "___" rather than NON.
     ''' </summary>
+    Public Const ADU_ADD As String = "ADD"                          '追加のみ
     Public Const ADU_UPD As String = "UPD"                          '更新のみ
     Public Const ADU_DEL As String = "DEL"                          '削除のみ
     Public Const ADU_NON As String = "NON"                          '異動なし(--NON-UPD--)
@@ -212,11 +212,11 @@ Public Class clsEnv
         '-----------------------------------------------------------------------------
         '   共通設定(System)
         '-----------------------------------------------------------------------------
-        Public MainLoopTimer As Integer = 600000                    '主処理のループするミリ秒
         ''' <summary>
         ''' XmlSerializer writes each public field as an element of the same name. A renamed field
         ''' is not read from older files and keeps the default shown here.
         ''' </summary>
+        Public MainLoopTimer As Integer = 600000                    '主処理のループするミリ秒
         Public MailSendWait As Integer = 0                          'メール送信後強制待機秒数
         Public CmdExecWait As Integer = 0                           'コマンド実行後強制待機秒数
         Public MailApndMax As Integer = 500000                      'メール通知のファイル内容のカットバイト数(10MB基準:1000000)
@@ -239,11 +239,11 @@ Public Class clsEnv
         '-----------------------------------------------------------------------------
         '   フォルダ設定単位の項目
         '-----------------------------------------------------------------------------
-        Public ChkFoldCHK() As Boolean = {False}
         ''' <summary>
         ''' These arrays are read by the same index. Adding or removing an entry must touch every
         ''' array to keep their lengths equal. Each starts with one element.
         ''' </summary>
+        Public ChkFoldCHK() As Boolean = {False}
         Public ChkFoldPTH() As String = {"C:\Sample\"}
         Public ChkFoldUID() As String = {""}
         Public ChkFoldPSW() As String = {""}
