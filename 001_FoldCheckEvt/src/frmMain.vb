@@ -7,9 +7,9 @@ Public Class frmMain
     Public blnLicense00 As Boolean = False
     Public blnCheckStop As Boolean = False
 
-    Dim Icon0 As System.Drawing.Icon = Nothing
-    Dim Icon1 As System.Drawing.Icon = Nothing
-    Dim Icon2 As System.Drawing.Icon = Nothing
+    Dim IconStart As System.Drawing.Icon = Nothing
+    Dim IconUpdate As System.Drawing.Icon = Nothing
+    Dim IconStop As System.Drawing.Icon = Nothing
 
     Dim DatPath As String = ""
     Dim TmpPath As String = ""
@@ -52,11 +52,11 @@ Public Class frmMain
             Me.Text = clsMain.ProgTitle & " (Ver." & fvi.ProductVersion & ")"
             lblMessage.Text = clsMain.ProgTitle & " Execute..."
 
-            Icon0 = GetIcon(0)
-            Icon1 = GetIcon(1)
-            Icon2 = GetIcon(2)
+            IconStart = GetIcon(0)
+            IconUpdate = GetIcon(1)
+            IconStop = GetIcon(2)
             nicMain.Text = clsMain.ProgTitle & " Start!!"
-            nicMain.Icon = Icon0
+            nicMain.Icon = IconStart
 
             Call clsEnv.initialize()
 
@@ -435,7 +435,7 @@ Public Class frmMain
                     Try
                         If blnCheckStop = False Then
                             tmrMain.Enabled = False
-                            nicMain.Icon = Icon2
+                            nicMain.Icon = IconStop
                             nicMain.Text = clsMain.ProgTitle & " Stop!!"
                             nicMain.ShowBalloonTip(10000, clsMain.ProgTitle, "停止(Stop!!)", ToolTipIcon.Warning)
                         End If
@@ -447,7 +447,7 @@ Public Class frmMain
                         If blnCheckStop = False Then
                             tmrMain.Interval = 30000
                             tmrMain.Enabled = True
-                            nicMain.Icon = Icon0
+                            nicMain.Icon = IconStart
                             nicMain.Text = clsMain.ProgTitle & " Start!!"
                             nicMain.ShowBalloonTip(10000, clsMain.ProgTitle, "" & (30000 / 1000) & "秒後に開始(Start " & (30000 / 1000) & " seconds later!!)", ToolTipIcon.Info)
                         End If
@@ -483,7 +483,7 @@ Public Class frmMain
                 tmrMain.Interval = 10000
                 tmrMain.Enabled = False
                 tmrMain.Enabled = True
-                nicMain.Icon = Icon0
+                nicMain.Icon = IconStart
                 nicMain.Text = clsMain.ProgTitle & " Start!!"
                 nicMain.ShowBalloonTip(10000, clsMain.ProgTitle, "" & 10 & "秒後に開始(Start " & 10 & " seconds later!!)", ToolTipIcon.Info)
             End If
@@ -511,7 +511,7 @@ Public Class frmMain
         Try
             blnCheckStop = True
             tmrMain.Enabled = False
-            nicMain.Icon = Icon2
+            nicMain.Icon = IconStop
             nicMain.Text = clsMain.ProgTitle & " Stop!!"
             nicMain.ShowBalloonTip(10000, clsMain.ProgTitle, "停止(Stop!!)", ToolTipIcon.Warning)
         Catch ex As Exception
@@ -529,9 +529,9 @@ Public Class frmMain
     Private Sub nicMain_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles nicMain.MouseDown
         tmrUpd.Enabled = False
         If (blnCheckStop = True Or My.Forms.frmSettingFolder.Visible = True) Then
-            nicMain.Icon = Icon2
+            nicMain.Icon = IconStop
         Else
-            nicMain.Icon = Icon0
+            nicMain.Icon = IconStart
         End If
     End Sub
 
@@ -550,9 +550,9 @@ Public Class frmMain
     Private Sub tmrUpd_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrUpd.Tick
         Static count As Integer = 0
         If (count Mod 2) = 0 Then
-            nicMain.Icon = Icon0
+            nicMain.Icon = IconStart
         Else
-            nicMain.Icon = Icon1
+            nicMain.Icon = IconUpdate
         End If
         count += 1
     End Sub
