@@ -57,17 +57,16 @@ Module modLog
 
         Try
 
-            Dim dtNow As DateTime = nowdt
             Dim logdir As String = AppDomain.CurrentDomain.BaseDirectory & "Log"
             If Not Directory.Exists(logdir) Then
                 Directory.CreateDirectory(logdir)
             End If
 
-            Dim strLogFile As String = logdir & "\FoldUpdLog" & dtNow.ToString("dd") & ".log"
+            Dim strLogFile As String = logdir & "\FoldUpdLog" & nowdt.ToString("dd") & ".log"
 
             'ログ期間明けのファイル削除
             Dim strPreLogFile As String =
-                    logdir & "\FoldUpdLog" & dtNow.AddDays(1).ToString("dd") & ".log"
+                    logdir & "\FoldUpdLog" & nowdt.AddDays(1).ToString("dd") & ".log"
             If File.Exists(strPreLogFile) Then
                 File.Delete(strPreLogFile)
             End If
@@ -92,7 +91,7 @@ Module modLog
                 psw = clsEnv.PSW_HEADER & clsCriptDes3.CryptDesStrs(psw, True, "20050530")
             End If
 
-            Dim strWriteData As String = dtNow.ToString("yyyy/MM/dd HH:mm:ss") & ControlChars.Tab
+            Dim strWriteData As String = nowdt.ToString("yyyy/MM/dd HH:mm:ss") & ControlChars.Tab
             strWriteData &= fcomp(0) & ControlChars.Tab & fpath & ControlChars.Tab & fcomp(2) _
                             & ControlChars.Tab & fcomp(3) & ControlChars.Tab & fcomp(4) & ControlChars.Tab & fcomp(5) _
                             & ControlChars.Tab & uid & ControlChars.Tab & psw & ControlChars.Tab & psv
