@@ -1,9 +1,9 @@
 # Builds FoldCheckEvt (with NonZip and the stand-ins in stubs/) and runs the tests under Xvfb.
-BIN = 001_FoldCheckEvt/src/bin/Debug/net48
+BIN = FoldCheckEvt/bin/Debug/net48
 TESTBIN = tests/FoldCheckEvt.Tests/bin/Debug/net48
 
 build: stubs/wininet/libwininet.so
-	dotnet build 001_FoldCheckEvt/src/FoldCheckEvt.vbproj
+	dotnet build FoldCheckEvt/FoldCheckEvt.vbproj
 	dotnet build stubs/RegisterTxt/RegisterTxt.vbproj
 
 stubs/wininet/libwininet.so: stubs/wininet/wininet.c
