@@ -45,14 +45,14 @@ Public Class clsFormInfo
                             ByVal WindowState As System.Windows.Forms.FormWindowState, _
                             ByVal WindowInfo() As String)
 
-        Dim Settingspass As String = System.AppDomain.CurrentDomain.BaseDirectory
-        Dim Path As String = Settingspass & FLD_SETTINGS & "\" & FIL_SETTINGS & "_" & _
+        Dim CurrentPath As String = System.AppDomain.CurrentDomain.BaseDirectory
+        Dim Path As String = CurrentPath & FLD_SETTINGS & "\" & FIL_SETTINGS & "_" & _
                              System.Reflection.Assembly.GetEntryAssembly.GetName().Name & "_" & _
                              FormName & ".xml"
         Try
 
-            If (Not System.IO.Directory.Exists(Settingspass & FLD_SETTINGS)) Then
-                System.IO.Directory.CreateDirectory(Settingspass & FLD_SETTINGS)
+            If (Not System.IO.Directory.Exists(CurrentPath & FLD_SETTINGS)) Then
+                System.IO.Directory.CreateDirectory(CurrentPath & FLD_SETTINGS)
             End If
 
             ' Append is False, so the file is truncated before serializing. A failure after this
@@ -110,8 +110,8 @@ Public Class clsFormInfo
                             ByRef WindowState As System.Windows.Forms.FormWindowState, _
                             ByRef WindowInfo() As String)
 
-        Dim Settingspass As String = System.AppDomain.CurrentDomain.BaseDirectory
-        Dim Path As String = Settingspass & FLD_SETTINGS & "\" & FIL_SETTINGS & "_" & _
+        Dim CurrentPath As String = System.AppDomain.CurrentDomain.BaseDirectory
+        Dim Path As String = CurrentPath & FLD_SETTINGS & "\" & FIL_SETTINGS & "_" & _
                              System.Reflection.Assembly.GetEntryAssembly.GetName().Name & "_" & _
                              FormName & ".xml"
 

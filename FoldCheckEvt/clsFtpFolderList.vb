@@ -1,7 +1,7 @@
 Imports System.IO
 Imports System.Threading
 
-Partial Public Class clsFtpFolderList
+Public Class clsFtpFolderList
     Inherits clsFolderList
 
     Dim zipObj As New clsZip

@@ -1,4 +1,4 @@
-Partial Public Class clsWinFolderList
+Public Class clsWinFolderList
     Inherits clsFolderList
     Dim zipObj As New clsZip
 
